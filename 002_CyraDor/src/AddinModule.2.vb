@@ -183,9 +183,9 @@ Partial Public Class AddinModule
 
         Try
             If StreamEnableCheckBox.Pressed Then
-                IsStreamingEnabled = True
+                XLLModule.IsStreamingEnabled = True
             Else
-                IsStreamingEnabled = False
+                XLLModule.IsStreamingEnabled = False
             End If
         Catch ex As Exception
             LogMessageToFile(ex)
@@ -196,6 +196,35 @@ Partial Public Class AddinModule
 
 
     Private Sub SetAutoRefreshTimers()
+        AutoRefresh1Timer = New System.Windows.Forms.Timer With {.Interval = 60000, .Enabled = True}
+        AutoRefresh5Timer = New System.Windows.Forms.Timer With {.Interval = 300000, .Enabled = True}
+        AddHandler AutoRefresh1Timer.Tick, Sub(sender, e) If AutoRefreshMinuteCheckBox.Pressed Then AutoRefresh1Timer_Tick(sender, e)
+        AddHandler AutoRefresh5Timer.Tick, Sub(sender, e) If AutoRefreshFiveMinutesCheckBox.Pressed Then AutoRefresh5Timer_Tick(sender, e)
+    End Sub
+    Private AutoRefresh1Timer As System.Windows.Forms.Timer
+    Private AutoRefresh5Timer As System.Windows.Forms.Timer
+
+    ''' <summary>
+    ''' Logs the exceptions that no handler caught.
+    ''' </summary>
+    Private Sub AddExceptionHandler()
+        AddHandler AppDomain.CurrentDomain.UnhandledException, Sub(sender, e) LogMessageToFile(TryCast(e.ExceptionObject, Exception), Nothing)
+    End Sub
+
+    ''' <summary>
+    ''' Puts back the cell's earlier formula, else its earlier value, when the function wizard is cancelled.
+    ''' </summary>
+    Private Sub retainLastValue(formula As String, value As String, cell As Microsoft.Office.Interop.Excel.Range)
+        If formula <> "" Then
+            cell.Formula = formula
+        Else
+            cell.Value = value
+        End If
+    End Sub
+
+    Private Sub AddinModule_OnError(ByVal e As AddinExpress.MSO.ADXErrorEventArgs) Handles Me.OnError
+        MsgBox(String.Format("{0}{1}{2}{3}{4}", e.ADXError.Message, Environment.NewLine, e.ADXError.InnerException?.Message, Environment.NewLine, e.ADXError.InnerException?.StackTrace), MsgBoxStyle.OkOnly)
+        e.Handled = True
     End Sub
 
     Shared Function FileInUse(ByVal path As String) As Boolean
@@ -203,7 +232,7 @@ Partial Public Class AddinModule
             ' OpenOrCreate creates the file if it is missing. Because sharing is ReadWrite, this
             ' returns True only when an IOException occurs, such as another process holding the
             ' file exclusively. Other exceptions propagate.
-            Using f = New System.IO.FileStream(path, IO.FileMode.OpenOrCreate, System.IO.FileAccess.ReadWrite, IO.FileShare.ReadWrite)
+            Using f = New System.IO.FileStream(path, System.IO.FileMode.OpenOrCreate, System.IO.FileAccess.ReadWrite, System.IO.FileShare.ReadWrite)
                 Return False
             End Using
         Catch ex As IOException
@@ -337,7 +366,7 @@ Partial Public Class AddinModule
         If CheckSettingPage = True Then
 
             Try
-                Dim result As String = XLLContainer.getURLString(mainurlforapisetting + "getCacheValues", True)
+                Dim result As String = XLLModule.XLLContainer.getURLString(mainurlforapisetting + "getCacheValues", True)
                 ' The service replies with three "#"-separated numbers, e.g. "30#3200#9000" gives
                 ' Short 30, Medium 3200, Long 9000. A missing part or non-numeric text throws and
                 ' all three fall back to the defaults.
@@ -510,7 +539,7 @@ Partial Public Class AddinModule
     End Function
 
     Public Shared Function GetUrlStringMain(url As String, Optional Cached As Boolean = True)
-        Return XLLContainer.getURLString(url, Cached)
+        Return XLLModule.XLLContainer.getURLString(url, Cached)
     End Function
 
     Private Sub App_WorkbookOpen() Handles AdxExcelAppEvents1.WorkbookOpen, AdxExcelAppEvents1.NewWorkbook

@@ -23,7 +23,7 @@ Partial Public Class AddinModule
             ' Sorting before filtering gives the same order as the reverse, because Where keeps
             ' order. Items appear alphabetically by Description.
             Dim functionsForCategory = allFunctions.OrderBy(Function(x) x.Description).ToList()
-            functionsForCategory = functionsForCategory.Where(Function(x) x.FunctionCategory = category).ToList()
+            functionsForCategory = functionsForCategory.Where(Function(x) x.Category = category).ToList()
 
             ' Cleared before adding, so the menu holds only the buttons created in this call.
             onCreateEvent.Clear()

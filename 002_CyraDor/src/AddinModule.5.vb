@@ -26,11 +26,6 @@ Imports System.Threading.Timer
 Partial Public Class AddinModule
     Inherits AddinExpress.MSO.ADXAddinModule
 
-    Public ReadOnly Property ExcelApp() As Microsoft.Office.Interop.Excel._Application
-        Get
-            Return CType(Me.HostApplication, Microsoft.Office.Interop.Excel._Application)
-        End Get
-    End Property
 
 #Region "Intrinsic Value"
     ''' <summary>

@@ -230,10 +230,7 @@ Public Class ApplicationOptions
     End Property
 
 
-    ''' <summary>
-    ''' Not part of IApplicationOptions, so callers can only reach it through this class.
-    ''' </summary>
-    Public ReadOnly Property PelterenEncryptedUsername As String
+    Public ReadOnly Property PelterenEncryptedUsername As String Implements IApplicationOptions.PelterenEncryptedUsername
         Get
             Return _options.PelterenEncryptedUsername
         End Get
@@ -331,11 +328,11 @@ Public Class ApplicationOptions
         Get
             If String.IsNullOrEmpty(_defaultFileName) Then
                 ' The folder has to exist before the settings file can be written into it.
-                If Not IO.Directory.Exists(IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "QuoteMedia")) Then
-                    IO.Directory.CreateDirectory(IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "QuoteMedia"))
+                If Not System.IO.Directory.Exists(System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "QuoteMedia")) Then
+                    System.IO.Directory.CreateDirectory(System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "QuoteMedia"))
 
                 End If
-                _defaultFileName = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "QuoteMedia", "appsettings.json")
+                _defaultFileName = System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "QuoteMedia", "appsettings.json")
             End If
             Return _defaultFileName
         End Get

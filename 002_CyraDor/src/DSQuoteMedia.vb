@@ -149,7 +149,7 @@ Public Class DSQuoteMedia
         ' and that error is caught and logged.
         AddHandler _applicationOptions.OptionsChanged, AddressOf OnOptionsUpdated
 
-        Dim baseProvider As QuoteMediaAuthenticationProvider = New QuoteMediaAuthenticationProvider(_applicationOptions)
+        Dim baseProvider As SelmeRenAuthenticationProvider = New SelmeRenAuthenticationProvider(_applicationOptions)
         Dim passwordDecorator As QouteMediaAuthenticationProviderPasswordAutoRestoreDecorator = New QouteMediaAuthenticationProviderPasswordAutoRestoreDecorator(baseProvider, _applicationOptions, New QuoteMediaPasswordStorage(_applicationOptions))
         ' The provider chain is base provider, then password auto-restore, then shared SID. The
         ' outermost wrapper is the one stored and used everywhere in this class.
@@ -161,7 +161,7 @@ Public Class DSQuoteMedia
 
         _progressReporter = New ExcelProgressReporter
 
-        _requestFactory = New QuoteMediaRequestFactory(Me, _authenticationProvider, _applicationOptions, _progressReporter, _cancellationToken)
+        _requestFactory = New SelmeRenRequestFactory(Me, _authenticationProvider, _applicationOptions, _progressReporter, _cancellationToken)
     End Sub
     Private Sub OnOptionsUpdated(optionName As String)
         Try
@@ -369,7 +369,7 @@ Public Class DSQuoteMedia
 
         client.Headers.Add("Content-Type", "application/xml")
 
-        Using stream As IO.Stream = client.OpenRead(url)
+        Using stream As System.IO.Stream = client.OpenRead(url)
             ' The response stream is closed when the Using block ends, after the whole document
             ' has been loaded into memory.
             Return XDocument.Load(stream)
@@ -434,7 +434,7 @@ Public Class DSQuoteMedia
             ' A fresh base provider is built, outside the decorator chain this class uses, and
             ' forced to sign in with the given user and password. Nothing values are passed
             ' through as given.
-            Dim auth As IAuthenticationProvider = New QuoteMediaAuthenticationProvider(_applicationOptions).WithAuthenticationUrl(AuthUrl).WithUser(user).WithPassword(pass)
+            Dim auth As IAuthenticationProvider = New SelmeRenAuthenticationProvider(_applicationOptions).WithAuthenticationUrl(AuthUrl).WithUser(user).WithPassword(pass)
             auth.ForceAuthenticate()
 
             Return auth.IsSessionValid(Nothing)

@@ -134,7 +134,7 @@ Public Class DefaultSelmeRenRequest
 
         Dim sid = _authenticationProvider.GetSid()
 
-        Dim requestUrl = $"{_applicationOptions.SelmeRenApiUrl}{method}.xml?webmasterId={_applicationOptions.SelmeRenWebMasterId}&sid={sid}{args}"
+        Dim requestUrl = $"{_applicationOptions.QuoteMediaApiUrl}{method}.xml?webmasterId={_applicationOptions.QuoteMediaWebMasterId}&sid={sid}{args}"
         Return requestUrl
 
     End Function

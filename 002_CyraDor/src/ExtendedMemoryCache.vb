@@ -128,7 +128,7 @@ Public Class ExtendedMemoryCache
         Return Nothing
     End Function
 
-    Public Function ShowContents() As Hashtable
+    Public Function ShowContents() As Hashtable Implements Pelteren.Common.IApplicationCache.ShowContents
         Dim tableCopy As New Hashtable
         Try
             For Each row As KeyValuePair(Of String, Object) In Me
@@ -140,10 +140,10 @@ Public Class ExtendedMemoryCache
     End Function
 
     Private Shared Function GetCacheFilePath() As String
-        Return IO.Path.Combine(XLLModule.XLLContainer.GetTempFolder, "DataFile.dat")
+        Return System.IO.Path.Combine(XLLModule.XLLContainer.GetTempFolder, "DataFile.dat")
     End Function
 
-    Public Sub SaveToFile()
+    Public Sub SaveToFile() Implements Pelteren.Common.IApplicationCache.SaveToFile
         Try
             If GetCount = 0 Then Return
             SyncLock _fileLock
@@ -152,8 +152,8 @@ Public Class ExtendedMemoryCache
                 For Each row As KeyValuePair(Of String, Object) In Me
                     tableCopy.Add(row.Key, row.Value)
                 Next
-                Using fs As New IO.FileStream(filePath, IO.FileMode.Create)
-                    Using gzipStream As New IO.Compression.GZipStream(fs, IO.Compression.CompressionMode.Compress)
+                Using fs As New System.IO.FileStream(filePath, System.IO.FileMode.Create)
+                    Using gzipStream As New System.IO.Compression.GZipStream(fs, System.IO.Compression.CompressionMode.Compress)
                         Dim bf As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter()
                         bf.Serialize(gzipStream, tableCopy)
                     End Using
@@ -165,15 +165,15 @@ Public Class ExtendedMemoryCache
         End Try
     End Sub
 
-    Public Sub LoadFromFile()
+    Public Sub LoadFromFile() Implements Pelteren.Common.IApplicationCache.LoadFromFile
         Try
             Dim filePath As String = GetCacheFilePath()
-            If Not IO.File.Exists(filePath) Then Return
+            If Not System.IO.File.Exists(filePath) Then Return
             SyncLock _fileLock
                 Dim tempTable As Hashtable
                 Dim formatter As System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
-                Using fs As New IO.FileStream(filePath, IO.FileMode.Open)
-                    Using gzipStream As New IO.Compression.GZipStream(fs, IO.Compression.CompressionMode.Decompress)
+                Using fs As New System.IO.FileStream(filePath, System.IO.FileMode.Open)
+                    Using gzipStream As New System.IO.Compression.GZipStream(fs, System.IO.Compression.CompressionMode.Decompress)
                         formatter = New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter()
                         tempTable = CType(formatter.Deserialize(gzipStream), Hashtable)
                     End Using
@@ -186,11 +186,11 @@ Public Class ExtendedMemoryCache
         End Try
     End Sub
 
-    Public Sub ClearFile()
+    Public Sub ClearFile() Implements Pelteren.Common.IApplicationCache.ClearFile
         Try
             Dim filePath As String = GetCacheFilePath()
-            If IO.File.Exists(filePath) Then
-                IO.File.Delete(filePath)
+            If System.IO.File.Exists(filePath) Then
+                System.IO.File.Delete(filePath)
                 MsgBox("Cache file deleted successfully.")
             Else
                 MsgBox("Cache file does not exist.")

@@ -4,5 +4,5 @@ Public Interface ISerializer
     ''' <summary>
     ''' The caller supplies the StreamReader; the content comes back as a DataTable.
     ''' </summary>
-    Function Deserialize(ByVal oStreamReader As IO.StreamReader) As DataTable
+    Function Deserialize(ByVal oStreamReader As System.IO.StreamReader) As DataTable
 End Interface

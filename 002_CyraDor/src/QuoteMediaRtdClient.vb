@@ -61,6 +61,17 @@ Public Class QuoteMediaRtdClient
 
     Private ReadOnly authenticationProvider As IAuthenticationProvider
 
+    Public Sub New(authenticationProvider As IAuthenticationProvider)
+        Me.authenticationProvider = authenticationProvider
+        Me.RTDSymbols = New Dictionary(Of String, SymbolInfo)
+        Me.RTDCache = New Dictionary(Of String, Dictionary(Of String, Object))
+        Me.RTDConnectionLock = New Object
+        Me.GarbageCollectorTimer = New System.Timers.Timer(10000)
+        AddHandler Me.GarbageCollectorTimer.Elapsed, AddressOf Me.GarbageCollectorTimerElapsed
+        Me.KeepAliveRtdTimer = New System.Timers.Timer(5000)
+        AddHandler Me.KeepAliveRtdTimer.Elapsed, AddressOf Me.KeepAliveRtdTimerElapsed
+    End Sub
+
     Private RTDUrl As String
 
     ''' <summary>
@@ -478,7 +489,7 @@ Public Class QuoteMediaRtdClient
     ''' <returns>True if connection exists</returns>
     Public Function IsConnected() As Boolean Implements IRtdClient.IsConnected
         ' Only the Open state counts, so Connecting returns False.
-        Return If(Not (Me.RTDClient Is Nothing), (Me.RTDClient.State = QuoteMedia.Streamer.Client.State.Open), False)
+        Return If(Not (Me.RTDClient Is Nothing), (Me.RTDClient.State = Global.QuoteMedia.Streamer.Client.State.Open), False)
     End Function
 
 
@@ -706,7 +717,7 @@ Public Class QuoteMediaRtdClient
         Try
             If Not (Me.suppressStreaming) Then
 
-                If Not (Me.RTDClient Is Nothing) AndAlso Me.RTDClient.State = QuoteMedia.Streamer.Client.State.Open Then
+                If Not (Me.RTDClient Is Nothing) AndAlso Me.RTDClient.State = Global.QuoteMedia.Streamer.Client.State.Open Then
 
                     ' Reset sticky counter
                     Me.stuckCounter = 0
@@ -727,7 +738,7 @@ Public Class QuoteMediaRtdClient
                         ' Handling closed connection
                         Me.Disconnect()
 
-                    ElseIf Me.RTDClient.State = QuoteMedia.Streamer.Client.State.Connecting Then
+                    ElseIf Me.RTDClient.State = Global.QuoteMedia.Streamer.Client.State.Connecting Then
 
                         ' Handling a sticky connection
                         Me.stuckCounter += 1

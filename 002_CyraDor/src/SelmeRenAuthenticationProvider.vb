@@ -51,8 +51,8 @@ Public Class SelmeRenAuthenticationProvider
 
         ' Must build the same key as ForceAuthenticate, otherwise a fresh sid is never found
         ' here.
-        Dim key = GetKey(If(_authUrl, _applicationOptions.SelmeRenAuthenticationUrl),
-                         If(_user, _applicationOptions.SelmeRenUser))
+        Dim key = GetKey(If(_authUrl, _applicationOptions.QuoteMediaAuthenticationUrl),
+                         If(_user, _applicationOptions.QuoteMediaUser))
 
         ' A cached sid is reused only while its ExpiredAt is still in the future. After that a
         ' new login is made.
@@ -95,10 +95,10 @@ Public Class SelmeRenAuthenticationProvider
 
         ' The webmaster id always comes from the options. The other values do so only when no
         ' override was set.
-        Return ForceAuthenticate(_applicationOptions.SelmeRenWebMasterId,
-                                 If(_user, _applicationOptions.SelmeRenUser),
-                                 If(_password, _applicationOptions.SelmeRenPassword),
-                                 If(_authUrl, _applicationOptions.SelmeRenAuthenticationUrl))
+        Return ForceAuthenticate(_applicationOptions.QuoteMediaWebMasterId,
+                                 If(_user, _applicationOptions.QuoteMediaUser),
+                                 If(_password, _applicationOptions.QuoteMediaPassword),
+                                 If(_authUrl, _applicationOptions.QuoteMediaAuthenticationUrl))
 
     End Function
 
@@ -109,8 +109,8 @@ Public Class SelmeRenAuthenticationProvider
 
         Try
             Dim sessionSid = If(sid, GetSid())
-            Dim webMasterId = _applicationOptions.SelmeRenWebMasterId
-            Dim authUri As New Uri(If(_authUrl, _applicationOptions.SelmeRenAuthenticationUrl))
+            Dim webMasterId = _applicationOptions.QuoteMediaWebMasterId
+            Dim authUri As New Uri(If(_authUrl, _applicationOptions.QuoteMediaAuthenticationUrl))
             Dim sessionUrl = $"https://{authUri.Host}/auth/v0/session/{webMasterId}?sid={sessionSid}"
             Dim client As New RestSharp.RestClient()
             Dim request As New RestRequest(sessionUrl, Method.GET) With {.Timeout = timeout}

@@ -6,4 +6,5 @@ Public Enum SymbolStatus
     Invalid
     Rejected
     Offline
+    Unavailable
 End Enum

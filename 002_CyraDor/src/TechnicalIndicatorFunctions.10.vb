@@ -7,6 +7,8 @@ Partial Public Class TechnicalIndicatorFunctions
     ''' </summary>
     Public Shared Function HTTrendLine(ByVal Data As Object)
         Dim RetC As TicTacTec.TA.Library.Core.RetCode
+        Dim OutBegIdx As Integer
+        Dim OutNbElement As Integer
         Dim ExcelOutput As System.Array = TechnicalCommonMethods.AnySeriesDoubleData(Data)
         'Convert the excel output to the InputArray to be used in calculation 
         Dim MyInputArray(ExcelOutput.GetUpperBound(0)) As Double
@@ -31,6 +33,8 @@ Partial Public Class TechnicalIndicatorFunctions
     ''' </summary>
     Public Shared Function MAMA1(ByVal Data As Object, ByVal FastLimit As Double, ByVal SlowLimit As Double)
         Dim RetC As TicTacTec.TA.Library.Core.RetCode
+        Dim OutBegIdx As Integer
+        Dim OutNbElement As Integer
         Dim ExcelOutput As System.Array = TechnicalCommonMethods.AnySeriesDoubleData(Data)
         'Convert the excel output to the InputArray to be used in calculation 
         Dim MyInputArray(ExcelOutput.GetUpperBound(0)) As Double
@@ -60,6 +64,8 @@ Partial Public Class TechnicalIndicatorFunctions
     End Function
     Public Shared Function Midpoint1(ByVal Data As Object, ByVal Days As Integer, ByVal MAType As Integer)
         Dim RetC As TicTacTec.TA.Library.Core.RetCode
+        Dim OutBegIdx As Integer
+        Dim OutNbElement As Integer
         Dim ExcelOutput As System.Array = TechnicalCommonMethods.AnySeriesDoubleData(Data)
         'Convert the excel output to the InputArray to be used in calculation 
         Dim MyInputArray(ExcelOutput.GetUpperBound(0)) As Double
@@ -85,6 +91,8 @@ Partial Public Class TechnicalIndicatorFunctions
     End Function
     Public Shared Function WMA1(ByVal Data As Object, ByVal Days As Integer)
         Dim RetC As TicTacTec.TA.Library.Core.RetCode
+        Dim OutBegIdx As Integer
+        Dim OutNbElement As Integer
         Dim ExcelOutput As System.Array = TechnicalCommonMethods.AnySeriesDoubleData(Data)
         'Convert the excel output to the InputArray to be used in calculation 
         Dim MyInputArray(ExcelOutput.GetUpperBound(0)) As Double
@@ -107,6 +115,8 @@ Partial Public Class TechnicalIndicatorFunctions
     End Function
     Public Shared Function TRIMA1(ByVal Data As Object, ByVal Days As Integer)
         Dim RetC As TicTacTec.TA.Library.Core.RetCode
+        Dim OutBegIdx As Integer
+        Dim OutNbElement As Integer
         Dim ExcelOutput As System.Array = TechnicalCommonMethods.AnySeriesDoubleData(Data)
         'Convert the excel output to the InputArray to be used in calculation 
         Dim MyInputArray(ExcelOutput.GetUpperBound(0)) As Double
@@ -129,6 +139,8 @@ Partial Public Class TechnicalIndicatorFunctions
     End Function
     Public Shared Function TEMA1(ByVal Data As Object, ByVal Days As Integer)
         Dim RetC As TicTacTec.TA.Library.Core.RetCode
+        Dim OutBegIdx As Integer
+        Dim OutNbElement As Integer
         Dim ExcelOutput As System.Array = TechnicalCommonMethods.AnySeriesDoubleData(Data)
         'Convert the excel output to the InputArray to be used in calculation 
         Dim MyInputArray(ExcelOutput.GetUpperBound(0)) As Double
@@ -152,6 +164,8 @@ Partial Public Class TechnicalIndicatorFunctions
     End Function
     Public Shared Function T31(ByVal Data As Object, ByVal Days As Integer, ByVal VFactor As Double)
         Dim RetC As TicTacTec.TA.Library.Core.RetCode
+        Dim OutBegIdx As Integer
+        Dim OutNbElement As Integer
         Dim ExcelOutput As System.Array = TechnicalCommonMethods.AnySeriesDoubleData(Data)
         'Convert the excel output to the InputArray to be used in calculation 
         Dim MyInputArray(ExcelOutput.GetUpperBound(0)) As Double
@@ -179,6 +193,8 @@ Partial Public Class TechnicalIndicatorFunctions
 
     Public Shared Function MA1(ByVal Data As Object, ByVal Days As Integer, ByVal MAType As Integer)
         Dim RetC As TicTacTec.TA.Library.Core.RetCode
+        Dim OutBegIdx As Integer
+        Dim OutNbElement As Integer
         Dim ExcelOutput As System.Array = TechnicalCommonMethods.AnySeriesDoubleData(Data)
         'Convert the excel output to the InputArray to be used in calculation 
         Dim MyInputArray(ExcelOutput.GetUpperBound(0)) As Double
@@ -205,6 +221,8 @@ Partial Public Class TechnicalIndicatorFunctions
 
     Public Shared Function KAMA1(ByVal Data As Object, ByVal Days As Integer)
         Dim RetC As TicTacTec.TA.Library.Core.RetCode
+        Dim OutBegIdx As Integer
+        Dim OutNbElement As Integer
         Dim ExcelOutput As System.Array = TechnicalCommonMethods.AnySeriesDoubleData(Data)
         'Convert the excel output to the InputArray to be used in calculation 
         Dim MyInputArray(ExcelOutput.GetUpperBound(0)) As Double
@@ -227,6 +245,8 @@ Partial Public Class TechnicalIndicatorFunctions
     End Function
     Public Shared Function DEMA1(ByVal Data As Object, ByVal Days As Integer)
         Dim RetC As TicTacTec.TA.Library.Core.RetCode
+        Dim OutBegIdx As Integer
+        Dim OutNbElement As Integer
         Dim ExcelOutput As System.Array = TechnicalCommonMethods.AnySeriesDoubleData(Data)
         'Convert the excel output to the InputArray to be used in calculation 
         Dim MyInputArray(ExcelOutput.GetUpperBound(0)) As Double
@@ -249,6 +269,8 @@ Partial Public Class TechnicalIndicatorFunctions
     End Function
     Public Shared Function BBANDS1(ByVal Data As Object, ByVal Days As Integer, ByVal NbDevUp As Integer, ByVal NbDevDown As Integer, ByVal MAType As Integer)
         Dim RetC As TicTacTec.TA.Library.Core.RetCode
+        Dim OutBegIdx As Integer
+        Dim OutNbElement As Integer
         Dim ExcelOutput As System.Array = TechnicalCommonMethods.AnySeriesDoubleData(Data)
         'Convert the excel output to the InputArray to be used in calculation 
         Dim MyInputArray(ExcelOutput.GetUpperBound(0)) As Double
@@ -285,6 +307,8 @@ Partial Public Class TechnicalIndicatorFunctions
     End Function
     Public Shared Function TRIX(ByVal Data As Object, ByVal Days As Integer)
         Dim RetC As TicTacTec.TA.Library.Core.RetCode
+        Dim OutBegIdx As Integer
+        Dim OutNbElement As Integer
         Dim ExcelOutput As System.Array = TechnicalCommonMethods.AnySeriesDoubleData(Data)
         'Convert the excel output to the InputArray to be used in calculation 
         Dim MyInputArray(ExcelOutput.GetUpperBound(0)) As Double
@@ -308,6 +332,8 @@ Partial Public Class TechnicalIndicatorFunctions
     End Function
     Public Shared Function stochrsi(ByVal Data As Object, ByVal Days As Integer, ByVal FastKPeriod As Integer, ByVal FastDPeriod As Integer, ByVal FastDMAType As Integer)
         Dim RetC As TicTacTec.TA.Library.Core.RetCode
+        Dim OutBegIdx As Integer
+        Dim OutNbElement As Integer
         Dim ExcelOutput As System.Array = TechnicalCommonMethods.AnySeriesDoubleData(Data)
         'Convert the excel output to the InputArray to be used in calculation 
         Dim MyInputArray(ExcelOutput.GetUpperBound(0)) As Double
@@ -342,6 +368,8 @@ Partial Public Class TechnicalIndicatorFunctions
     End Function
     Public Shared Function RSI(ByVal Data As Object, ByVal Days As Integer)
         Dim RetC As TicTacTec.TA.Library.Core.RetCode
+        Dim OutBegIdx As Integer
+        Dim OutNbElement As Integer
         ' Data is late-bound here. Its first-dimension upper bound sizes the buffer whether it is
         ' a Double() or a sheet range.
         Dim Mydata(Data.GetUpperBound(0)) As Double
@@ -374,6 +402,8 @@ Partial Public Class TechnicalIndicatorFunctions
     End Function
     Public Shared Function RateOfChanger100(ByVal Data As Object, ByVal Days As Integer)
         Dim RetC As TicTacTec.TA.Library.Core.RetCode
+        Dim OutBegIdx As Integer
+        Dim OutNbElement As Integer
         Dim ExcelOutput As System.Array = TechnicalCommonMethods.AnySeriesDoubleData(Data)
         'Convert the excel output to the InputArray to be used in calculation 
         Dim MyInputArray(ExcelOutput.GetUpperBound(0)) As Double
@@ -398,6 +428,8 @@ Partial Public Class TechnicalIndicatorFunctions
 
     Public Shared Function RateOfChangep(ByVal Data As Object, ByVal Days As Integer)
         Dim RetC As TicTacTec.TA.Library.Core.RetCode
+        Dim OutBegIdx As Integer
+        Dim OutNbElement As Integer
         Dim ExcelOutput As System.Array = TechnicalCommonMethods.AnySeriesDoubleData(Data)
         'Convert the excel output to the InputArray to be used in calculation 
         Dim MyInputArray(ExcelOutput.GetUpperBound(0)) As Double
@@ -420,6 +452,8 @@ Partial Public Class TechnicalIndicatorFunctions
     End Function
     Public Shared Function RateOfChange(ByVal Data As Object, ByVal Days As Integer)
         Dim RetC As TicTacTec.TA.Library.Core.RetCode
+        Dim OutBegIdx As Integer
+        Dim OutNbElement As Integer
         Dim ExcelOutput As System.Array = TechnicalCommonMethods.AnySeriesDoubleData(Data)
         'Convert the excel output to the InputArray to be used in calculation 
         Dim MyInputArray(ExcelOutput.GetUpperBound(0)) As Double
@@ -443,6 +477,8 @@ Partial Public Class TechnicalIndicatorFunctions
 
     Public Shared Function PPO(ByVal Data As Object, ByVal FastPeriod As Integer, ByVal SlowPeriod As Integer, ByVal MAType As Integer)
         Dim RetC As TicTacTec.TA.Library.Core.RetCode
+        Dim OutBegIdx As Integer
+        Dim OutNbElement As Integer
         Dim ExcelOutput As System.Array = TechnicalCommonMethods.AnySeriesDoubleData(Data)
         'Convert the excel output to the InputArray to be used in calculation 
         Dim MyInputArray(ExcelOutput.GetUpperBound(0)) As Double

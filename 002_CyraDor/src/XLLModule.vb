@@ -214,7 +214,7 @@ Partial Public Class XLLModule
                         End If
                     End If
                     'getting data
-                    Dim calldata = Pelteren.Common.WebRequestHelper.GetShortString($"{myurl}?u={publicvars.NorriRiaEncryptedUsername}")
+                    Dim calldata = Pelteren.Common.WebRequestHelper.GetShortString($"{myurl}?u={publicvars.MarketXLSEncryptedUsername}")
                     publicvars.mycache.Add(shortUrl, calldata, True)
                     Return calldata
                 End If
@@ -230,7 +230,7 @@ Partial Public Class XLLModule
         Public Shared Function GetDouble(ByVal doublestring As String) As Double
 
             Dim TempValue As Double
-            Dim sep As String = Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
+            Dim sep As String = System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
             ' Both "." and "," become the current decimal separator, so under an English culture
             ' "3,5" parses as 3.5. If parsing fails, TempValue stays 0.
             Double.TryParse(Replace(Replace(doublestring, ".", sep), ",", sep), TempValue)
@@ -244,7 +244,7 @@ Partial Public Class XLLModule
             Dim res As Double
             ' Empty or non-numeric text falls through and returns 0.
             If String.IsNullOrWhiteSpace(value) OrElse IsNumeric(value) = False Then
-            ElseIf Globalization.CultureInfo.CurrentCulture.TwoLetterISOLanguageName <> "en" Then
+            ElseIf System.Globalization.CultureInfo.CurrentCulture.TwoLetterISOLanguageName <> "en" Then
                 res = GetDouble(value)
                 Return res
             Else

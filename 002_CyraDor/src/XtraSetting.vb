@@ -38,7 +38,7 @@ Public Class XtraSetting
     End Sub
 
     Sub AuthUser()
-        Dim proxy = New QuoteMediaAuthenticationProvider(_applicationOptions)
+        Dim proxy = New SelmeRenAuthenticationProvider(_applicationOptions)
         ' The base provider is wrapped by the password-restore decorator, then the session-sharing
         ' decorator, and authentication goes through the outermost.
         Dim proxy_password = New QouteMediaAuthenticationProviderPasswordAutoRestoreDecorator(proxy, _applicationOptions, New QuoteMediaPasswordStorage(_applicationOptions))

@@ -1,0 +1,8 @@
+Namespace Global.MarketXls.Utilities.OptionSymbols
+
+    Public Enum OptionSymbolType
+        [Call]
+        Put
+    End Enum
+
+End Namespace
