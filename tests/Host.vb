@@ -1,0 +1,29 @@
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' The add-in loaded once, as the host program loads it, into the Excel stand-in.
+''' </summary>
+Public Module Host
+
+    Private _app As Application
+
+    Public ReadOnly Property App As Application
+        Get
+            If _app Is Nothing Then
+                _app = New Application()
+                AddinExpress.MSO.ADXHost.Load(GetType(CyraDor.AddinModule).Assembly, _app)
+            End If
+            Return _app
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Enters a formula (or a value) in a cell of the active sheet and gives the cell's value.
+    ''' </summary>
+    Public Function Enter(address As String, formula As Object) As Object
+        Dim cell As Range = App.ActiveSheet.Range(address)
+        cell.Formula = formula
+        Return cell.Value
+    End Function
+
+End Module
