@@ -26,4 +26,25 @@ Public Module Host
         Return cell.Value
     End Function
 
+    ''' <summary>
+    ''' Runs an action, answering OK to each message box it shows; gives their texts.
+    ''' </summary>
+    Public Function AnswerMessageBoxes(action As Action) As List(Of String)
+        Dim texts As New List(Of String)
+        Dim timer As New Windows.Forms.Timer With {.Interval = 100}
+        AddHandler timer.Tick, Sub()
+                                   For Each box In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form).Where(Function(f) f.GetType().Name = "MessageBoxForm").ToList()
+                                       texts.Add(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box))
+                                       box.Close()
+                                   Next
+                               End Sub
+        timer.Start()
+        Try
+            action()
+        Finally
+            timer.Dispose()
+        End Try
+        Return texts
+    End Function
+
 End Module

@@ -1,10 +1,138 @@
+Imports System.Runtime.InteropServices
+Imports AddinExpress.MSO
+
+''' <summary>
+''' The ribbon and worksheet-function jobs, run as a user runs them in the host.
+''' </summary>
 Public Class HostTests
 
+    Private Const NoServer As String = "Cannot connect to the QS RTD server."
+
     <Fact>
-    Public Sub IsProcessRunningFindsTheHost()
-        Dim name = Process.GetCurrentProcess().ProcessName
-        Assert.Equal(True, Enter("A1", $"=IsProcessRunning(""{name}"")"))
+    Public Sub StartupLogsTheExcelVersion()
+        Dim app = Host.App
+        Dim log = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "SelmeRen", "AddinLog.txt")
+        Assert.Contains(File.ReadAllLines(log), Function(line) Text.RegularExpressions.Regex.IsMatch(line, " - (v[^:]*: )?16$"))
+    End Sub
+
+    <Fact>
+    Public Sub IsProcessRunningAndQsFunctionsWithoutTheServer()
+        Assert.Equal(True, Enter("A1", $"=IsProcessRunning(""{Process.GetCurrentProcess().ProcessName}"")"))
         Assert.Equal(False, Enter("A2", "=IsProcessRunning(""nosuchprogram"")"))
+        Assert.Equal(NoServer, Enter("A3", "=qsLastPrice(""MSFT:US"")"))
+    End Sub
+
+    <Fact>
+    Public Sub FunctionMenusListTheirFunctionsAndWriteTheExample()
+        For Each menu In {"AdxRibbonMenu_Quotes", "AdxRibbonMenuVolume", "AdxRibbonMenuIndicators", "AdxRibbonMenuKeyRatios", "AdxRibbonMenuPerformance", "AdxRibbonMenu_Reference"}
+            Dim problem As String = Nothing
+            Dim captions = ADXHost.OpenMenu(menu, problem).Select(Function(b) b.Caption).ToList()
+            Assert.Null(problem)
+            Assert.NotEmpty(captions)
+            Assert.Equal(captions.OrderBy(Function(c) c).ToList(), captions)
+        Next
+        ADXHost.OpenMenu("AdxRibbonMenu_Quotes", Nothing)
+        App.ActiveSheet.Range("C1").Select()
+        Assert.Null(ADXHost.Click("adxRibbonButton_qsLastPrice"))
+        Assert.Equal("=qsLastPrice(""MSFT:US"")", App.ActiveCell.Formula)
+    End Sub
+
+    <Fact>
+    Public Sub OptionButtonsWriteTheirFormulaAndCancelPutsTheCellBack()
+        Dim buttons = ADXHost.OpenMenu("AdxRibbonMenuOptions", Nothing)
+        Assert.Equal(24, buttons.Length)
+        App.ActiveSheet.Range("C2").Select()
+        For Each button In buttons
+            Enter("C2", "keep")
+            Assert.Null(ADXHost.Click(button.Id))
+            Assert.True(App.ActiveCell.HasFormula, button.Caption)
+            Assert.StartsWith("=qs", App.ActiveCell.Formula)
+
+            Enter("C2", "=1+1")
+            Application.NextWizardAnswer = False
+            ADXHost.Click(button.Id)
+            Assert.Equal("=1+1", App.ActiveCell.Formula)
+            Enter("C2", "keep")
+            Application.NextWizardAnswer = False
+            ADXHost.Click(button.Id)
+            Assert.Equal("keep", App.ActiveCell.Value)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub RefreshNowRestartsRtdServersAndReentersFormulas()
+        Dim calls = 0
+        Application.RegisterFunction("TestCalls", Function(args) Interlocked.Increment(calls))
+        Application.RegisterFunction("TestRtd", Function(args) App.WorksheetFunction.RTD("cyrador.testrtd", "", "x"))
+        Enter("D1", "=TestCalls()")
+        Enter("D2", "=TestRtd()")
+        Dim before = TestRtdServer.Terminated
+
+        Assert.Null(ADXHost.Click("RefreshNow"))
+
+        Assert.Equal(2.0, CDbl(App.ActiveSheet.Range("D1").Value))
+        Assert.Equal(before + 1, TestRtdServer.Terminated)
+    End Sub
+
+    <Fact>
+    Public Sub StreamButtonsAnswerFromTheCacheAndBackWithARecalculation()
+        Assert.Null(ADXHost.Click("adxRibbonButtonStreamStatus"))
+        Try
+            Assert.Equal("", Enter("D3", "=qsLastPrice(""NOTCACHED:US"")"))
+            Assert.StartsWith("adxRibbonButtonStreamStatus is hidden", ADXHost.Click("adxRibbonButtonStreamStatus"))
+        Finally
+            Assert.Null(ADXHost.Click("adxRibbonButtonStreamOff"))
+        End Try
+        Assert.Equal(NoServer, App.ActiveSheet.Range("D3").Value)
+    End Sub
+
+    <Fact>
+    Public Sub AnExceptionInARibbonHandlerReachesOnError()
+        Dim book = App.ActiveWorkbook
+        book.Close()
+        Try
+            Dim result As String = "not clicked"
+            Dim messages = AnswerMessageBoxes(Sub() result = ADXHost.Click("AdxRibbonButtonAskPrice"))
+            Assert.Null(result)
+            Assert.Single(messages)
+        Finally
+            App.Workbooks.Add()
+        End Try
+    End Sub
+
+End Class
+
+''' <summary>
+''' An RTD server that counts how often Excel ends it.
+''' </summary>
+<ProgId("cyrador.testrtd")>
+Public Class TestRtdServer
+    Implements IRtdServer
+
+    Public Shared Terminated As Integer
+
+    Public Function ServerStart(CallbackObject As IRTDUpdateEvent) As Integer Implements IRtdServer.ServerStart
+        Return 1
+    End Function
+
+    Public Function ConnectData(TopicID As Integer, ByRef Strings As Array, ByRef GetNewValues As Boolean) As Object Implements IRtdServer.ConnectData
+        Return "x"
+    End Function
+
+    Public Function RefreshData(ByRef TopicCount As Integer) As Array Implements IRtdServer.RefreshData
+        TopicCount = 0
+        Return New Object(1, -1) {}
+    End Function
+
+    Public Sub DisconnectData(TopicID As Integer) Implements IRtdServer.DisconnectData
+    End Sub
+
+    Public Function Heartbeat() As Integer Implements IRtdServer.Heartbeat
+        Return 1
+    End Function
+
+    Public Sub ServerTerminate() Implements IRtdServer.ServerTerminate
+        Terminated += 1
     End Sub
 
 End Class

@@ -470,6 +470,76 @@ Partial Public Class AddinModule
     End Sub
 #End Region
 
+#Region "Convert Option Symbol"
+    ''' <summary>
+    ''' Converts the option symbol in each selected cell, in place, to the format named by format. A cell that is
+    ''' empty or holds no option symbol keeps its value: OptionSymbolConvert then gives a message, which does not
+    ''' convert to itself as a symbol in that format does.
+    ''' </summary>
+    Private Sub ConvertSelectedOptionSymbols(format As String)
+        For Each cell As Excel.Range In ExcelApp.Selection
+            Dim text = TryCast(cell.Value, String)
+            If String.IsNullOrWhiteSpace(text) Then Continue For
+            Dim converted As String = XLLBrokersAdditionalModule.XLLContainer.OptionSymbolConvert(text, "", format)
+            If XLLBrokersAdditionalModule.XLLContainer.OptionSymbolConvert(converted, "", format) = converted Then
+                cell.Value = converted
+            End If
+        Next
+    End Sub
+
+    Private Sub AdxRibbonButtonToQMOption_OnClick(sender As Object, control As IRibbonControl, pressed As Boolean) Handles AdxRibbonButtonToQMOption.OnClick
+        ConvertSelectedOptionSymbols("QM")
+    End Sub
+
+    Private Sub AdxRibbonButtonToYFOption_OnClick(sender As Object, control As IRibbonControl, pressed As Boolean) Handles AdxRibbonButtonToYFOption.OnClick
+        ConvertSelectedOptionSymbols("YF")
+    End Sub
+
+    Private Sub AdxRibbonButtonToCSOption_OnClick(sender As Object, control As IRibbonControl, pressed As Boolean) Handles AdxRibbonButtonToCSOption.OnClick
+        ConvertSelectedOptionSymbols("CS")
+    End Sub
+
+    Private Sub AdxRibbonButtonToTSOption_OnClick(sender As Object, control As IRibbonControl, pressed As Boolean) Handles AdxRibbonButtonToTSOption.OnClick
+        ConvertSelectedOptionSymbols("TS")
+    End Sub
+
+    Private Sub AdxRibbonButtonToTDAOption_OnClick(sender As Object, control As IRibbonControl, pressed As Boolean) Handles AdxRibbonButtonToTDAOption.OnClick
+        ConvertSelectedOptionSymbols("TDA")
+    End Sub
+
+    Private Sub AdxRibbonButtonToESOption_OnClick(sender As Object, control As IRibbonControl, pressed As Boolean) Handles AdxRibbonButtonToESOption.OnClick
+        ConvertSelectedOptionSymbols("ES")
+    End Sub
+
+    Private Sub AdxRibbonButtonToETOption_OnClick(sender As Object, control As IRibbonControl, pressed As Boolean) Handles AdxRibbonButtonToETOption.OnClick
+        ConvertSelectedOptionSymbols("ET")
+    End Sub
+
+    Private Sub AdxRibbonButtonToMSOption_OnClick(sender As Object, control As IRibbonControl, pressed As Boolean) Handles AdxRibbonButtonToMSOption.OnClick
+        ConvertSelectedOptionSymbols("MS")
+    End Sub
+
+    Private Sub AdxRibbonButtonToIBOption_OnClick(sender As Object, control As IRibbonControl, pressed As Boolean) Handles AdxRibbonButtonToIBOption.OnClick
+        ConvertSelectedOptionSymbols("IB")
+    End Sub
+
+    Private Sub AdxRibbonButtonToToSOption_OnClick(sender As Object, control As IRibbonControl, pressed As Boolean) Handles AdxRibbonButtonToToSOption.OnClick
+        ConvertSelectedOptionSymbols("TOS")
+    End Sub
+
+    Private Sub AdxRibbonButtonToBCOption_OnClick(sender As Object, control As IRibbonControl, pressed As Boolean) Handles AdxRibbonButtonToBCOption.OnClick
+        ConvertSelectedOptionSymbols("BC")
+    End Sub
+
+    Private Sub AdxRibbonButtonToONOption_OnClick(sender As Object, control As IRibbonControl, pressed As Boolean) Handles AdxRibbonButtonToONOption.OnClick
+        ConvertSelectedOptionSymbols("ON")
+    End Sub
+
+    Private Sub AdxRibbonButton193_OnClick(sender As Object, control As IRibbonControl, pressed As Boolean) Handles AdxRibbonButton193.OnClick
+        ConvertSelectedOptionSymbols("Tradier")
+    End Sub
+#End Region
+
     <System.Diagnostics.DebuggerNonUserCode()>
     Public Sub New()
         MyBase.New()
