@@ -336,7 +336,7 @@ Partial Public Class TechnicalIndicatorFunctions
     ''' </summary>
     Public Shared Function Beta(ByVal data As Object, ByVal data2 As Object, ByVal days As Integer) As Object
         Dim doubleData1 As Array = TechnicalCommonMethods.AnySeriesDoubleData(data)
-        Dim close(doubleData1.GetUpperBound(0)) As Double
+        Dim close(doubleData1.GetUpperBound(0) - 1) As Double
 
         ' The data stays newest first here, so each return is measured against the next older
         ' price. For example, 110 followed by 100 gives (110 - 100) / 100 = 0.10.
@@ -346,7 +346,7 @@ Partial Public Class TechnicalIndicatorFunctions
         Next
 
         Dim doubleData2 As Array = TechnicalCommonMethods.AnySeriesDoubleData(data2)
-        Dim close2(doubleData2.GetUpperBound(0)) As Double
+        Dim close2(doubleData2.GetUpperBound(0) - 1) As Double
 
         For i As Integer = 0 To UBound(doubleData2) - 1
             close2(i) = doubleData2(i, 0)

@@ -42,7 +42,7 @@ Partial Public Class TechnicalIndicatorFunctions
 
         ' array1 goes down column 0 and array2 down column 1, so a worksheet range gets one series
         ' per column.
-        Dim NewArray(UBound(array1), UBound(array2)) As Double
+        Dim NewArray(UBound(array1), 1) As Double
 
         For x As Integer = 0 To UBound(array1)
             NewArray(x, 0) = array1(x)
@@ -58,7 +58,7 @@ Partial Public Class TechnicalIndicatorFunctions
 
     Public Shared Function Combine3ArraysOutput(array1 As Array, array2 As Array, array3 As Array) As Array
 
-        Dim NewArray(UBound(array1), UBound(array2)) As Double
+        Dim NewArray(UBound(array1), 2) As Double
 
         For x As Integer = 0 To UBound(array1)
             NewArray(x, 0) = array1(x)

@@ -321,6 +321,7 @@ Partial Public Class TechnicalIndicatorFunctions
         TA.Library.Core.StochF(0, UBound(inReal), High, Low, Close, FastKPeriod, FastDPeriod, _
                         FastDMAType, -10, -10, outFixedK, outFixedD)
         Reverse(outFixedK)
+        Reverse(outFixedD)
         Return Combine2ArraysOutput(outFixedK, outFixedD)
     End Function
 
