@@ -151,7 +151,7 @@ Partial Public Class AddinModule
     ''' </summary>
     Private Sub GotoWebSiteRibbonButton_OnClick(sender As Object, control As IRibbonControl, pressed As Boolean) Handles GotoWebSiteRibbonButton.OnClick
         'Process XLL add-in menu item click.
-        System.Diagnostics.Process.Start("http://www.vendor.example/RTDdocs/")
+        OpenUrl("http://www.vendor.example/RTDdocs/")
     End Sub
 
     ''' <summary>
@@ -173,7 +173,7 @@ Partial Public Class AddinModule
 
     Private Sub AdxRibbonButtonTemplates_OnClick(sender As Object, control As IRibbonControl, pressed As Boolean) Handles AdxRibbonButtonTemplates.OnClick
         'Process XLL add-in menu item click.
-        System.Diagnostics.Process.Start("http://www.vendor.example/RTDdocs/")
+        OpenUrl("http://www.vendor.example/RTDdocs/")
     End Sub
 
     ''' <summary>

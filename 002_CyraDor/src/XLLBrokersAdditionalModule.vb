@@ -399,6 +399,10 @@ Public Class XLLBrokersAdditionalModule
             Return CallRtdServerQs(QSProgId, symbol, "Description", "NA")
         End Function
 
+        Public Shared Function qsDescription(ByVal symbol As String) As Object
+            Return CallRtdServerQs(QSProgId, symbol, "Description", "NA")
+        End Function
+
         <FunctionDescription(Description:="Volume", Category:=FunctionCategory.Volume, Example:="=qsVolume(""MSFT:US"")")>
         Public Shared Function qsVolume(ByVal symbol As String) As Object
             ' The display name is "Volume", but the fallback key is "Accumulatedvolume".

@@ -48,7 +48,7 @@ Public Class XtraFormLogin
         _applicationOptions.QuoteMediaClientId = newClientId
         _applicationOptions.Save(Nothing)
         ' Only the URL is lowercased; the saved id keeps the case the user typed.
-        Process.Start("http://pelterenxls.com/" + newClientId.ToLower())
+        OpenUrl("http://pelterenxls.com/" + newClientId.ToLower())
         Me.Close()
     End Sub
 

@@ -46,8 +46,8 @@ Namespace Microsoft.Office.Interop.Excel
                     id = _lastId
                     Dim topicStrings As Array = strings.Cast(Of Object).ToArray()
                     Dim getNewValues As Boolean = True
-                    _topicIds(key) = id
                     _topics(id) = New Topic With {.Server = server, .Value = server.ConnectData(id, topicStrings, getNewValues)}
+                    _topicIds(key) = id
                 Else
                     ' Other topics that changed meanwhile get their cells recalculated as after UpdateNotify.
                     For Each topic In Refresh(server).Where(Function(t) t IsNot _topics(id))
