@@ -48,3 +48,67 @@ Public Module Host
     End Function
 
 End Module
+
+''' <summary>
+''' The Pelteren stand-in program built with the solution, run on a copy of its data files (Data, kept across
+''' restarts) and ended by Stop or Dispose, so no Pelteren process outlives its user.
+''' </summary>
+Public Class PelterenProgram
+    Implements IDisposable
+
+    Private Shared ReadOnly BinFolder As String = AppDomain.CurrentDomain.BaseDirectory
+    Private Shared ReadOnly Folder As String = Path.GetFullPath(Path.Combine(BinFolder, "..", "..", "..", "..", "stubs", "Pelteren", "bin", New DirectoryInfo(BinFolder).Parent.Name, "net48"))
+    Public ReadOnly Data As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "pelteren-" & Guid.NewGuid().ToString("N"))).FullName
+    Private _process As Process
+
+    ''' <summary>The address it listens on, e.g. http://127.0.0.1:5087/.</summary>
+    Public Property Url As String
+
+    ''' <summary>
+    ''' Copies the data files (again) and starts the program listening on the port; waits until the port answers.
+    ''' </summary>
+    Public Sub Start(port As String)
+        For Each source In Directory.GetFiles(Path.Combine(Folder, "Data"), "*", SearchOption.AllDirectories)
+            Dim target = Path.Combine(Data, source.Substring(Path.Combine(Folder, "Data").Length + 1))
+            Directory.CreateDirectory(Path.GetDirectoryName(target))
+            File.Copy(source, target, True)
+        Next
+        Dim info As New ProcessStartInfo(Path.Combine(Folder, "Pelteren"), """" & Path.Combine(Folder, "Pelteren.exe") & """") With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        info.EnvironmentVariables("PELTEREN_PORT") = port
+        info.EnvironmentVariables("PELTEREN_DATA") = Data
+        _process = Process.Start(info)
+        Url = "http://127.0.0.1:" & port & "/"
+        For i = 1 To 100
+            Try
+                Using client As New Net.Sockets.TcpClient("127.0.0.1", CInt(port))
+                End Using
+                Return
+            Catch ex As Net.Sockets.SocketException
+                Thread.Sleep(100)
+            End Try
+        Next
+        Throw New TimeoutException("Pelteren did not start.")
+    End Sub
+
+    Public Sub [Stop]()
+        If _process Is Nothing Then Return
+        If Not _process.HasExited Then _process.Kill()
+        _process.WaitForExit()
+        _process.Dispose()
+        _process = Nothing
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        [Stop]()
+        Directory.Delete(Data, True)
+    End Sub
+
+    Public Shared Function FreePort() As String
+        Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        listener.Start()
+        Dim found = CType(listener.LocalEndpoint, Net.IPEndPoint).Port
+        listener.Stop()
+        Return found.ToString()
+    End Function
+
+End Class

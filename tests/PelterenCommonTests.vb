@@ -47,7 +47,7 @@ Public Class PelterenCommonTests
 
     <Fact>
     Public Sub MissingOrBrokenOptionsFileLoadsDefaults()
-        For Each name In {TempFile(), TempFile("{ ""QuoteMediaUser"": ")}
+        For Each name In {TempFile(), TempFile(""), TempFile("{ ""QuoteMediaUser"": ")}
             Dim options As New FileApplicationOptions()
             options.QuoteMediaUser = "trader"
             options.Load(name)

@@ -9,11 +9,9 @@ Public Class QsRtdTests
     Implements IDisposable
 
     Private Const NoServer As String = "Cannot connect to the QS RTD server."
-    Private Shared ReadOnly BinFolder As String = AppDomain.CurrentDomain.BaseDirectory
-    Private Shared ReadOnly PelterenFolder As String = Path.GetFullPath(Path.Combine(BinFolder, "..", "..", "..", "..", "stubs", "Pelteren", "bin", New DirectoryInfo(BinFolder).Parent.Name, "net48"))
-    Private Shared ReadOnly Port As String = FreePort()
-    Private ReadOnly _data As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "qsrtd-" & Guid.NewGuid().ToString("N"))).FullName
-    Private _server As Process
+    Private Shared ReadOnly Port As String = PelterenProgram.FreePort()
+    Private ReadOnly _server As New PelterenProgram
+    Private ReadOnly _data As String = _server.Data
 
     Shared Sub New()
         Environment.SetEnvironmentVariable("PELTEREN_PORT", Port)
@@ -86,54 +84,23 @@ Public Class QsRtdTests
         Start()
         Assert.Equal(CDbl(Data("MSFT:US", "Change")), Enter("Q7", "=qsChange(""MSFT:US"")"))
         StopServer()
-        Start(FreePort())
+        Start(PelterenProgram.FreePort())
         Assert.Equal(NoServer, Enter("Q7", "=qsChange(""MSFT:US"")"))
         Assert.Equal(NoServer, Enter("Q8", "=qsBeta(""IBM:US"")"))
     End Sub
 
-    ' Starts the program built with the solution, on a copy of its data files, listening on the given port (by
-    ' default the one this process asks); waits until the port answers.
+    ' Starts the program on the given port (by default the one this process asks).
     Private Sub Start(Optional listenPort As String = Nothing)
-        For Each source In Directory.GetFiles(Path.Combine(PelterenFolder, "Data"))
-            File.Copy(source, Path.Combine(_data, Path.GetFileName(source)), True)
-        Next
-        listenPort = If(listenPort, Port)
-        Dim info As New ProcessStartInfo(Path.Combine(PelterenFolder, "Pelteren"), """" & Path.Combine(PelterenFolder, "Pelteren.exe") & """") With {.UseShellExecute = False, .RedirectStandardOutput = True}
-        info.EnvironmentVariables("PELTEREN_PORT") = listenPort
-        info.EnvironmentVariables("PELTEREN_DATA") = _data
-        _server = Process.Start(info)
-        For i = 1 To 100
-            Try
-                Using client As New Net.Sockets.TcpClient("127.0.0.1", CInt(listenPort))
-                End Using
-                Return
-            Catch ex As Net.Sockets.SocketException
-                Thread.Sleep(100)
-            End Try
-        Next
-        Throw New TimeoutException("Pelteren did not start.")
+        _server.Start(If(listenPort, Port))
     End Sub
 
     Private Sub StopServer()
-        If _server Is Nothing Then Return
-        If Not _server.HasExited Then _server.Kill()
-        _server.WaitForExit()
-        _server.Dispose()
-        _server = Nothing
+        _server.Stop()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        StopServer()
-        Directory.Delete(_data, True)
+        _server.Dispose()
     End Sub
-
-    Private Shared Function FreePort() As String
-        Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-        listener.Start()
-        Dim found = CType(listener.LocalEndpoint, Net.IPEndPoint).Port
-        listener.Stop()
-        Return found.ToString()
-    End Function
 
     ' The data file's row for a symbol (column Topic first) and one cell of it.
     Private Function Row(symbol As String) As String()

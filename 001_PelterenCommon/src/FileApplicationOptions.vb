@@ -113,7 +113,7 @@ Public Class FileApplicationOptions
 
     Public ReadOnly Property QuoteMediaHost As String Implements IApplicationOptions.QuoteMediaHost
         Get
-            Return Me.UrlBaseArray(Me.QuoteMediaDataCenter)
+            Return If(String.IsNullOrEmpty(_options.QuoteMediaHost), Me.UrlBaseArray(Me.QuoteMediaDataCenter), _options.QuoteMediaHost)
         End Get
     End Property
 
@@ -284,7 +284,7 @@ Public Class FileApplicationOptions
                     Using oFileStream As FileStream = New FileStream(_filePath, FileMode.Open)
                         Using oStreamReader As StreamReader = New StreamReader(oFileStream)
                             Dim oJsonString = oStreamReader.ReadToEnd()
-                            _options = JsonConvert.DeserializeObject(Of OptionsModel)(oJsonString)
+                            _options = If(JsonConvert.DeserializeObject(Of OptionsModel)(oJsonString), New OptionsModel)
                         End Using
                     End Using
 
@@ -299,7 +299,7 @@ Public Class FileApplicationOptions
 
     Private Sub GetAndStoreApiUrlAndDbConnection()
         Try
-            Dim staticAppSettings = WebRequestHelper.GetShortString("https://settings.example/api/v2.1/staticappsettings/?t=" + Date.Now.ToLocalTime)
+            Dim staticAppSettings = WebRequestHelper.GetShortString(If(_options.StaticAppSettingsUrl, "https://settings.example/api/v2.1/staticappsettings/") + "?t=" + Date.Now.ToLocalTime)
             _mainurlforapisetting = staticAppSettings.Split("+")(1)
             _databaseConnectionString = staticAppSettings.Split("+")(0)
 

@@ -18,4 +18,8 @@ Public Class OptionsModel
     Public Property PelteRenUsername As String
     Public Property UDUserName As String
     Public Property UDPassword As String
+    ' Optional: a QuoteMedia base address (ending in "/") used instead of the data center's, e.g. a stand-in.
+    Public Property QuoteMediaHost As String
+    ' Optional: the address of the vendor's static settings, used instead of the fixed one.
+    Public Property StaticAppSettingsUrl As String
 End Class

@@ -547,8 +547,8 @@ Partial Public Class AddinModule
 
     Public Function getFormattedOptionChain(ByVal Symbol As String)
         Try
-            Dim lst As New DataTable
             Dim symbolquery As String() = {"symbol", Symbol, "greeks", "True", "inclExpired", "False", "money", "All", Nothing}
+            Dim lst As DataTable = QuoteMedia.GetList("getOptionChain", symbolquery)
             Dim CallOptions As List(Of Quotes) = SeparateListByOptionType(lst, called)
             Dim PutOptions As List(Of Quotes) = SeparateListByOptionType(lst, CallPutType.Put.ToString)
 

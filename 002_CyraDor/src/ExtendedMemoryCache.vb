@@ -118,7 +118,7 @@ Public Class ExtendedMemoryCache
                     'do nothing
             End Select
         Else
-            If ExtraCacheSeconds > 0 Then newExpiry.AddSeconds(ExtraCacheSeconds)
+            newExpiry = Date.Now.AddSeconds(publicvars.Short_Time + ExtraCacheSeconds)
         End If
         Return New DateTimeOffset(newExpiry)
     End Function

@@ -111,7 +111,8 @@ Public Class SelmeRenAuthenticationProvider
             Dim sessionSid = If(sid, GetSid())
             Dim webMasterId = _applicationOptions.QuoteMediaWebMasterId
             Dim authUri As New Uri(If(_authUrl, _applicationOptions.QuoteMediaAuthenticationUrl))
-            Dim sessionUrl = $"https://{authUri.Host}/auth/v0/session/{webMasterId}?sid={sessionSid}"
+            ' Relative to .../auth/p/authenticate/v0/, so the configured scheme, port and base path are kept.
+            Dim sessionUrl = New Uri(authUri, $"../../../v0/session/{webMasterId}?sid={sessionSid}").ToString()
             Dim client As New RestSharp.RestClient()
             Dim request As New RestRequest(sessionUrl, Method.GET) With {.Timeout = timeout}
             Dim response As IRestResponse = client.Execute(request)

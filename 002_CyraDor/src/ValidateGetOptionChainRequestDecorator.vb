@@ -12,7 +12,7 @@ Public Class ValidateGetOptionChainRequestDecorator
     ' General parameters
     Private _validArguments As String() = {"symbol", "excode", "expire", "callput", "money", "page", "symbolsPerPage", "expireMin",
                                            "expireMax", "strikeMin", "strikeMax", "inclZeroVol", "inclExpired", "timezone", "exclude", "webmasterId",
-                                           "prettyPrint"}
+                                           "prettyPrint", "greeks"}
 
     Public Sub New(ByRef originalRequest As IDataSellerRequest)
 

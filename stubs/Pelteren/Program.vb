@@ -7,7 +7,9 @@ Module Program
     Public ReadOnly DataFolder As String = If(Environment.GetEnvironmentVariable("PELTEREN_DATA"), Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data"))
 
     Private ReadOnly Handlers As New Dictionary(Of String, Func(Of HttpListenerRequest, String(), String))(StringComparer.OrdinalIgnoreCase) From {
-        {"qs", AddressOf QsRtd.Answer}
+        {"qs", AddressOf QsRtd.Answer},
+        {"quotemedia", AddressOf QuoteMedia.Answer},
+        {"pelteren", AddressOf Vendor.Answer}
     }
 
     Sub Main()
@@ -22,7 +24,7 @@ Module Program
         Loop
     End Sub
 
-    ' Unknown host: 404. A handler's exception: 500 with its message.
+    ' Unknown host: 404. A handler's StatusException: its status and message; another exception: 500 with its message.
     Private Sub Serve(context As HttpListenerContext)
         Dim status = 200, text As String
         Try
@@ -34,6 +36,9 @@ Module Program
                 status = 404
                 text = "No such host."
             End If
+        Catch ex As StatusException
+            status = ex.Status
+            text = ex.Message
         Catch ex As Exception
             status = 500
             text = ex.Message
@@ -47,3 +52,18 @@ Module Program
     End Sub
 
 End Module
+
+''' <summary>
+''' Thrown by a handler to answer with another status than 200.
+''' </summary>
+Public Class StatusException
+    Inherits Exception
+
+    Public ReadOnly Status As Integer
+
+    Public Sub New(status As Integer, message As String)
+        MyBase.New(message)
+        Me.Status = status
+    End Sub
+
+End Class
