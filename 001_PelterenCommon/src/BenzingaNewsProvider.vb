@@ -40,7 +40,8 @@ End Class
 Public Class BenzingaNewsProvider
     Implements INewsProvider
 
-    Private Const UrlBase As String = "https://api.benzinga.com/api/v2/news"
+    ' Benzinga's news address; the environment variable BENZINGA_NEWS_URL, when set, is used instead (e.g. a stand-in).
+    Private ReadOnly UrlBase As String = If(Environment.GetEnvironmentVariable("BENZINGA_NEWS_URL"), "https://api.benzinga.com/api/v2/news")
 
     Private _apiKey As String
     Private _encryptedUserName As String

@@ -9,7 +9,8 @@ Module Program
     Private ReadOnly Handlers As New Dictionary(Of String, Func(Of HttpListenerRequest, String(), String))(StringComparer.OrdinalIgnoreCase) From {
         {"qs", AddressOf QsRtd.Answer},
         {"quotemedia", AddressOf QuoteMedia.Answer},
-        {"pelteren", AddressOf Vendor.Answer}
+        {"pelteren", AddressOf Vendor.Answer},
+        {"benzinga", AddressOf News.Answer}
     }
 
     Sub Main()
