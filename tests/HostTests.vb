@@ -8,9 +8,12 @@ Public Class HostTests
 
     Private Const NoServer As String = "Cannot connect to the QS RTD server."
 
+    Public Sub New()
+        Dim app = Host.App
+    End Sub
+
     <Fact>
     Public Sub StartupLogsTheExcelVersion()
-        Dim app = Host.App
         Dim log = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "SelmeRen", "AddinLog.txt")
         Assert.Contains(File.ReadAllLines(log), Function(line) Text.RegularExpressions.Regex.IsMatch(line, " - (v[^:]*: )?16$"))
     End Sub

@@ -147,17 +147,17 @@ Public Class CandleAutoUpdatingCache
             Dim diff As Double = (Date.Now - last1mItemTime).TotalMinutes
             If (diff > 2) Then
                 _1m_data = _dataSeller.GetOhlcHistory(key.Symbol, 1)
-                _cache(key_1m) = _1m_data
+                _cache(key_1m) = _1m_data?.OrderByDescending(Function(x) x.Date).ToArray()
             End If
         Else
             _1m_data = _dataSeller.GetOhlcHistory(key.Symbol, 1)
             If _cache IsNot Nothing Then
-                _cache.Add(key_1m, _1m_data)
+                _cache(key_1m) = _1m_data?.OrderByDescending(Function(x) x.Date).ToArray()
             End If
         End If
 
         If key.TimePeriod > 1 Then
-            intervals = _1m_data.ConvertTo(key.TimePeriod)
+            intervals = _1m_data?.ConvertTo(key.TimePeriod)
         Else
             intervals = _1m_data
         End If

@@ -8,12 +8,13 @@
 '   symbol (attribute symbol) and page (attribute page, default 1); the answer is <results> with the chosen
 '   ones' attributes but those two (e.g. pagenumber, nextpage) and their elements; a symbol not there adds none.
 '   Other arguments are not read.
+' - cache/stream/v1/...: the market-data stream (QuoteMediaStream.vb).
 Imports System.Web.Script.Serialization
 
 Module QuoteMedia
 
     Private ReadOnly Folder As String = Path.Combine(DataFolder, "quotemedia")
-    Private ReadOnly Sessions As New Concurrent.ConcurrentDictionary(Of String, String)
+    Friend ReadOnly Sessions As New Concurrent.ConcurrentDictionary(Of String, String)
 
     Public Function Answer(request As HttpListenerRequest, segments As String()) As String
         Dim address = String.Join("/", segments)
@@ -23,6 +24,7 @@ Module QuoteMedia
             Throw New StatusException(401, "Session is not valid.")
         End If
         If segments.Length = 2 AndAlso segments(0) = "data" Then Return Data(segments(1), request.QueryString)
+        If segments.Length = 4 AndAlso address.StartsWith("cache/stream/v1/") Then Return QuoteMediaStream.Answer(request, segments(3))
         Throw New StatusException(404, "No such call.")
     End Function
 
