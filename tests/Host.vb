@@ -112,3 +112,15 @@ Public Class PelterenProgram
     End Function
 
 End Class
+
+''' <summary>
+''' The Pelteren program started on a free port, shared by the tests of a class.
+''' </summary>
+Public Class RunningPelterenProgram
+    Inherits PelterenProgram
+
+    Public Sub New()
+        Start(FreePort())
+    End Sub
+
+End Class

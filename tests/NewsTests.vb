@@ -8,21 +8,13 @@ Imports Pelteren.Common
 ''' pointing the provider at the news replacement. The calls counted for a user are read from the data file.
 ''' </summary>
 Public Class NewsTests
-    Implements IClassFixture(Of NewsTests.Server), IDisposable
+    Implements IClassFixture(Of RunningPelterenProgram), IDisposable
 
-    Public Class Server
-        Inherits PelterenProgram
-
-        Public Sub New()
-            Start(FreePort())
-        End Sub
-    End Class
-
-    Private ReadOnly _server As Server
+    Private ReadOnly _server As RunningPelterenProgram
     Private ReadOnly _user As String()
     Private ReadOnly _file As String = Path.Combine(Path.GetTempPath(), "news-" & Guid.NewGuid().ToString("N") & ".json")
 
-    Public Sub New(server As Server)
+    Public Sub New(server As RunningPelterenProgram)
         _server = server
         _user = File.ReadAllLines(Data("users.csv"))(1).Split(","c)
         Environment.SetEnvironmentVariable("BENZINGA_NEWS_URL", server.Url & "benzinga/api/v2/news")

@@ -13,24 +13,16 @@ Imports Pelteren.Common.Pelteren.Common.CloudStorage
 ''' through a data seller keeps no sid for a while: those use the user "trader", or end with a good one).
 ''' </summary>
 Public Class QuoteMediaTests
-    Implements IClassFixture(Of QuoteMediaTests.Server), IDisposable
-
-    Public Class Server
-        Inherits PelterenProgram
-
-        Public Sub New()
-            Start(FreePort())
-        End Sub
-    End Class
+    Implements IClassFixture(Of RunningPelterenProgram), IDisposable
 
     Private Shared ReadOnly PublicQuoteMedia As Reflection.FieldInfo = GetType(AddinModule).Assembly.GetType("CyraDor.publicvars").GetField("QuoteMedia")
-    Private ReadOnly _server As Server
+    Private ReadOnly _server As RunningPelterenProgram
     Private ReadOnly _folder As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "quotemedia-" & Guid.NewGuid().ToString("N"))).FullName
     Private ReadOnly _sellers As New List(Of DSQuoteMedia)
     Private ReadOnly _user As String()
     Private ReadOnly _previousQuoteMedia As Object = PublicQuoteMedia.GetValue(Nothing)
 
-    Public Sub New(server As Server)
+    Public Sub New(server As RunningPelterenProgram)
         _server = server
         _user = File.ReadAllLines(Path.Combine(server.Data, "quotemedia", "users.csv"))(1).Split(","c)
         Dim app = Host.App

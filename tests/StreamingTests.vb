@@ -11,24 +11,16 @@ Imports Pelteren.Common
 ''' (streamsettings.txt) and 1-minute bars (getIntervals.xml) in Data/quotemedia. The program runs once for the class.
 ''' </summary>
 Public Class StreamingTests
-    Implements IClassFixture(Of StreamingTests.Server), IDisposable
-
-    Public Class Server
-        Inherits PelterenProgram
-
-        Public Sub New()
-            Start(FreePort())
-        End Sub
-    End Class
+    Implements IClassFixture(Of RunningPelterenProgram), IDisposable
 
     Private Shared ReadOnly Vars As Type = GetType(AddinModule).Assembly.GetType("CyraDor.publicvars")
-    Private ReadOnly _server As Server
+    Private ReadOnly _server As RunningPelterenProgram
     Private ReadOnly _folder As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "streaming-" & Guid.NewGuid().ToString("N"))).FullName
     Private ReadOnly _sellers As New List(Of DSQuoteMedia)
     Private ReadOnly _previous As Object() = {Vars.GetField("QuoteMedia").GetValue(Nothing), Vars.GetField("DataSellers").GetValue(Nothing)}
     Private ReadOnly _interval As Integer
 
-    Public Sub New(server As Server)
+    Public Sub New(server As RunningPelterenProgram)
         _server = server
         _interval = CInt(File.ReadAllLines(Path.Combine(server.Data, "quotemedia", "streamsettings.txt")).Single(Function(l) l.StartsWith("interval=")).Substring(9))
         Dim app = Host.App
