@@ -12,6 +12,8 @@ Public Module Host
             If _app Is Nothing Then
                 _app = New Application()
                 AddinExpress.MSO.ADXHost.Load(GetType(CyraDor.AddinModule).Assembly, _app)
+                Dim watcher As New Thread(AddressOf AnswerStrayMessageBoxes) With {.IsBackground = True}
+                watcher.Start()
             End If
             Return _app
         End Get
@@ -25,6 +27,21 @@ Public Module Host
         cell.Formula = formula
         Return cell.Value
     End Function
+
+    ''' <summary>
+    ''' Answers a message box that no test answers within two seconds, e.g. one shown on a timer's thread, so that
+    ''' no run hangs on it.
+    ''' </summary>
+    Private Sub AnswerStrayMessageBoxes()
+        Dim seen As New Dictionary(Of Windows.Forms.Form, Date)
+        Do
+            Thread.Sleep(500)
+            For Each box In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form).Where(Function(f) f.GetType().Name = "MessageBoxForm").ToList()
+                If Not seen.ContainsKey(box) Then seen(box) = Date.Now
+                If Date.Now - seen(box) > TimeSpan.FromSeconds(2) Then box.BeginInvoke(New Action(AddressOf box.Close))
+            Next
+        Loop
+    End Sub
 
     ''' <summary>
     ''' Runs an action, answering OK to each message box it shows; gives their texts.

@@ -30,9 +30,9 @@ Public Class StreamingTests
         For Each created In _sellers
             created.StopStreaming()
         Next
+        App.RTD.RestartServers()
         Vars.GetField("QuoteMedia").SetValue(Nothing, _previous(0))
         Vars.GetField("DataSellers").SetValue(Nothing, _previous(1))
-        App.RTD.RestartServers()
         Directory.Delete(_folder, True)
     End Sub
 

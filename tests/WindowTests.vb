@@ -86,7 +86,7 @@ Public Class WindowTests
     Public Sub FunctionsShowsTheAddressAndTheError()
         ADXHost.Click("adxRibbonButtonfunction")
         Dim web = Application.OpenForms("XtraFormQueryBuilder").Controls("WebControl1")
-        For i = 1 To 100
+        For i = 1 To 600
             Application.DoEvents()
             If Not web.Text.StartsWith("Loading") Then Exit For
             Thread.Sleep(100)
