@@ -91,6 +91,24 @@ Public Class HostTests
         Assert.Equal(NoServer, App.ActiveSheet.Range("D3").Value)
     End Sub
 
+    ' The add-in's RealTime topic takes the seller's code (1, QuoteMedia) after symbol and metric, as DataSellerWithStream sends it.
+    <Fact>
+    Public Sub RtdFormulasReachTheQsServerAndTheAddinsOwnServer()
+        Dim port = If(Environment.GetEnvironmentVariable("PELTEREN_PORT"), PelterenProgram.FreePort())
+        Environment.SetEnvironmentVariable("PELTEREN_PORT", port)
+        Using server As New PelterenProgram
+            server.Start(port)
+            Try
+                Assert.Equal(412.35, Enter("E1", "=RTD(""pelteren.rtdserver"",,""msft:us"",""Last Price"")"))
+                Assert.Equal(-1.45, Enter("E2", "=RTD(""pelteren.rtdserver"",,""aapl:us"",""Change"")"))
+                Assert.Equal("QuoteMedia service is down", Enter("E3", "=RTD(""CyraDor.quotestrtd"",,""RealTime"",""MSFT"",""last"",1)"))
+                Assert.Equal("#N/A", Enter("E4", "=RTD(""no.such.server"",,""x"")"))
+            Finally
+                App.RTD.RestartServers()
+            End Try
+        End Using
+    End Sub
+
     <Fact>
     Public Sub AnExceptionInARibbonHandlerReachesOnError()
         Dim book = App.ActiveWorkbook

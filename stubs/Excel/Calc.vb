@@ -289,7 +289,7 @@ Namespace Microsoft.Office.Interop.Excel
                     Dim args = n.Args.Select(Function(a) Eval(a, sheet)).ToArray()
                     Dim failed = args.FirstOrDefault(Function(a) TypeOf a Is CellError)
                     If failed IsNot Nothing Then Return failed
-                    Return CallFunction(n.Name, args)
+                    Return CallFunction(n.Name, args, sheet)
             End Select
         End Function
 
@@ -306,9 +306,16 @@ Namespace Microsoft.Office.Interop.Excel
             Return New CellError("#VALUE!")
         End Function
 
-        Private Function CallFunction(name As String, args As Object()) As Object
+        Private Function CallFunction(name As String, args As Object(), sheet As Worksheet) As Object
             Try
                 Select Case name.ToUpperInvariant()
+                    Case "RTD"
+                        ' RTD(progId, server, topic1, ...) as WorksheetFunction.RTD; #N/A where no class has the ProgId.
+                        Try
+                            Return sheet.Book.App.RtdServers.GetValue(TextOf(Normalize(args(0))), args.Skip(2).Select(Function(t) TextOf(Normalize(t))).ToArray())
+                        Catch ex As COMException When ex.ErrorCode = &H800401F3
+                            Return New CellError("#N/A")
+                        End Try
                     Case "TODAY"
                         Return Date.Today.ToOADate()
                     Case "WEEKDAY"
