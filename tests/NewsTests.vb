@@ -84,6 +84,9 @@ Public Class NewsTests
         Assert.True(News().TestConnection())
         Assert.True(News().TestConnection(_user(0), _user(1)))
         Assert.False(News().TestConnection(_user(0), "wrong"))
+        ' The last user's password holds characters reserved in a URL: "/", "?" and "#".
+        Dim reserved = File.ReadAllLines(Data("users.csv")).Last().Split(","c)
+        Assert.True(News().TestConnection(reserved(0), reserved(1)))
     End Sub
 
     ' GetNews without an end date (or one within the hour) is cached a minute, older news a day, as are its items.

@@ -137,7 +137,7 @@ Public Class BenzingaNewsProvider
 
         Try
 
-            Dim response = WebRequestHelper.GetShortString($"{_pelteRenHost}benzinga_returnkey/{encryptedUserName}/{password}?u={_pelteRenEncryptedUsername}")
+            Dim response = WebRequestHelper.GetShortString($"{_pelteRenHost}benzinga_returnkey/{encryptedUserName}/{Uri.EscapeDataString(password)}?u={_pelteRenEncryptedUsername}")
             Dim stringsize As Integer = response.Length
             Dim splitlen As Integer = stringsize \ 4
             Dim substringarray As String() = Enumerable.Range(0, 4).Select(Function(i) CType(response.Substring(i * splitlen, splitlen), String)).ToArray()

@@ -17,7 +17,7 @@ Public Class CsvSerializer
 
             ' Add columns to oDT
             For Each aColumn In oTextFieldParser.ReadFields()
-                If String.IsNullOrEmpty(aColumn) Then aColumn = " "
+                If String.IsNullOrEmpty(aColumn) AndAlso Not oDT.Columns.Contains(" ") Then aColumn = " "
                 Dim oDC As DataColumn = New DataColumn(aColumn, GetType(String))
                 oDC.DefaultValue = String.Empty
                 oDT.Columns.Add(oDC)

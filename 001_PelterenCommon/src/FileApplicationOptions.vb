@@ -231,6 +231,7 @@ Public Class FileApplicationOptions
         End Get
         Set(value As String)
             _options.PelteRenUsername = value
+            _pelteRenEncryptedUsername = Nothing
             RaiseEvent OptionsChanged("PelterenUsername")
         End Set
     End Property
@@ -276,6 +277,7 @@ Public Class FileApplicationOptions
     Public Sub Load(Optional filePath As String = Nothing) Implements IApplicationOptions.Load
         If Not String.IsNullOrEmpty(filePath) Then _filePath = filePath
         If String.IsNullOrEmpty(_filePath) Then Return
+        _pelteRenEncryptedUsername = Nothing
 
         Try
             SyncLock (_fileLock)
@@ -306,9 +308,9 @@ Public Class FileApplicationOptions
         Catch msgEx As Exception
             Try
                 Dim TempDataFilePath = "https://files.example/tempdatafiles/new+folder/donotdelete.txt?t=" + Date.Now.ToLocalTime
-                Dim webClient As New System.Net.WebClient
-                Dim reader As New StreamReader(webClient.OpenRead(TempDataFilePath))
-                _mainurlforapisetting = reader.ReadToEnd
+                Using webClient As New System.Net.WebClient, reader As New StreamReader(webClient.OpenRead(TempDataFilePath))
+                    _mainurlforapisetting = reader.ReadToEnd
+                End Using
                 _databaseConnectionString = WebRequestHelper.GetShortString(_mainurlforapisetting + "urlstringfordatabase")
             Catch msgEx2 As Exception
             End Try
