@@ -296,4 +296,47 @@ Public Class IndicatorTests
         Exact(TI.SMA(Sheet(0, C), 3), 2, Function(t) Mean(C, t, 3))
     End Sub
 
+    ' Both results as the same Double series.
+    Private Shared Sub Same(expected As Object, actual As Object)
+        Assert.Equal(CType(expected, Double()), CType(actual, Double()))
+    End Sub
+
+    <Fact>
+    Public Sub RangeValuesFromASheetGiveWhatTheirArraysGive()
+        ' Excel gives a range's values as a 1-based array.
+        Dim book = App.Workbooks.Add()
+        Try
+            Dim cells = Function(address As String, values As Object(,))
+                            Dim range = book.Sheets(1).Range(address)
+                            range.Value = values
+                            Return range.Value
+                        End Function
+            Dim ohlc = cells("A1:D40", Sheet(0, O, H, L, C)), close = cells("F1:F40", Sheet(0, C)), volume = cells("H1:H40", Sheet(0, V))
+            Assert.Equal(1, CType(close, Array).GetLowerBound(0))
+            Same(TI.AvgPrice(Sheet(0, O, H, L, C)), TI.AvgPrice(ohlc))
+            Same(TI.Momemtum(Sheet(0, C), 5), TI.Momemtum(close, 5))
+            Same(TI.Momemtum(Sheet(0, O, H, L, C), 5), TI.Momemtum(ohlc, 5))
+            Same(TI.EMA1(Sheet(0, C), 10), TI.EMA1(close, 10))
+            Same(TI.RSI(Sheet(0, C), 14), TI.RSI(close, 14))
+            Same(TI.DCPeriod(Sheet(0, C)), TI.DCPeriod(close))
+            Same(TI.OnBalanceVolume(Sheet(0, C), Sheet(0, V)), TI.OnBalanceVolume(close, volume))
+            Assert.Equal(CDbl(TI.Beta(Sheet(0, C), Sheet(0, O), 10)), CDbl(TI.Beta(close, cells("J1:J40", Sheet(0, O)), 10)))
+        Finally
+            book.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AVolumeRangeReachingFurtherBackKeepsEachBarsVolume()
+        ' Prices of the newest Rows - 5 bars beside volumes of all Rows bars, newest first.
+        Dim recent = Function(x As Double()) x.Skip(5).ToArray()
+        Dim hlc = Sheet(0, recent(H), recent(L), recent(C)), ohlc = Sheet(0, recent(O), recent(H), recent(L), recent(C))
+        Dim closes = Sheet(0, recent(C)), volumes = Sheet(0, recent(V)), longer = Sheet(0, V)
+        Same(TI.MFI(hlc, volumes, 10), TI.MFI(hlc, longer, 10))
+        Same(TI.ChaikinADOscillator(ohlc, volumes, 3, 10), TI.ChaikinADOscillator(ohlc, longer, 3, 10))
+        Same(TI.ChaikinADLine(ohlc, volumes), TI.ChaikinADLine(ohlc, longer))
+        Same(TI.OnBalanceVolume(closes, volumes), TI.OnBalanceVolume(closes, longer))
+        Same(TI.Corel(closes, volumes, 10), TI.Corel(closes, longer, 10))
+    End Sub
+
 End Class

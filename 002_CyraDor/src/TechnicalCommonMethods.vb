@@ -14,9 +14,10 @@ Public Class TechnicalCommonMethods
     Public Shared Function OHLCDoubleData(ByVal data As Object) As Array
 
         Dim objUI As Excel._Application = AddinModule.CurrentInstance.ExcelApp
-        ' Sized from the upper bounds, so the target holds at least data.Length elements for the
-        ' linear copy. Array.Copy throws if an element cannot be stored as Double.
-        Dim dblDat(data.GetUpperBound(0), data.GetUpperBound(1)) As Double
+        ' Sized from the lengths, so a 1-based range value array and a 0-based array both give the
+        ' same 0-based rows and columns for the linear copy. Array.Copy throws if an element cannot
+        ' be stored as Double.
+        Dim dblDat(data.GetLength(0) - 1, data.GetLength(1) - 1) As Double
 
         Array.Copy(data, dblDat, data.Length)
         Return dblDat
@@ -48,7 +49,7 @@ Public Class TechnicalCommonMethods
             End If
         End If
 
-        Dim dblDat(xlRange.GetUpperBound(0), xlRange.GetUpperBound(1)) As Double
+        Dim dblDat(xlRange.GetLength(0) - 1, xlRange.GetLength(1) - 1) As Double
 
         Array.Copy(xlRange, dblDat, xlRange.Length)
         Return dblDat
@@ -78,7 +79,7 @@ Public Class TechnicalCommonMethods
         End If
         ' Requires a two-dimensional Object array, so any other shape throws here.
         Dim xlValues(,) As Object = xlRange
-        Dim dblDat(xlValues.GetUpperBound(0), xlValues.GetUpperBound(1)) As Double
+        Dim dblDat(xlValues.GetLength(0) - 1, xlValues.GetLength(1) - 1) As Double
 
         Array.Copy(xlValues, dblDat, xlValues.Length)
         Return dblDat
@@ -112,10 +113,10 @@ Public Class TechnicalCommonMethods
         End If
 
         Dim xlValues(,) As Object = xlRange
-        Dim dblDat(xlValues.GetUpperBound(0), xlValues.GetUpperBound(1)) As Double
+        Dim dblDat(xlValues.GetLength(0) - 1, xlValues.GetLength(1) - 1) As Double
 
         Array.Copy(xlValues, dblDat, xlValues.Length)
-        Return xlRange
+        Return dblDat
 
     End Function
 
@@ -126,7 +127,7 @@ Public Class TechnicalCommonMethods
             'and it will also handle empty rng.
             Throw New Exception("Selected data is very less, more appropriate data needed.")
         End If
-        Dim dblDat(xlRange.GetUpperBound(0), xlRange.GetUpperBound(1)) As Double
+        Dim dblDat(xlRange.GetLength(0) - 1, xlRange.GetLength(1) - 1) As Double
         ' A trial copy turns an element that cannot convert to Double into False instead of an
         ' exception.
         Try

@@ -370,8 +370,8 @@ Partial Public Class TechnicalIndicatorFunctions
         Dim RetC As TicTacTec.TA.Library.Core.RetCode
         Dim OutBegIdx As Integer
         Dim OutNbElement As Integer
-        ' Data is late-bound here. Its first-dimension upper bound sizes the buffer whether it is
-        ' a Double() or a sheet range.
+        ' Data is late-bound here. Its first-dimension upper bound sizes the buffer; for a sheet
+        ' range the buffer is sized again from the parsed rows below.
         Dim Mydata(Data.GetUpperBound(0)) As Double
         If TypeOf Data Is Double() Then
             ' A Double() is already a series. It is copied so the reversal below leaves the
@@ -380,6 +380,7 @@ Partial Public Class TechnicalIndicatorFunctions
         Else
             Dim ExcelOutput As System.Array = TechnicalCommonMethods.AnySeriesDoubleData(Data)
             'Convert the excel output to the InputArray to be used in calculation 
+            ReDim Mydata(UBound(ExcelOutput))
             Dim C1 As Integer
             For C1 = 0 To UBound(ExcelOutput)
                 Mydata(C1) = ExcelOutput(C1, 0)
@@ -393,10 +394,10 @@ Partial Public Class TechnicalIndicatorFunctions
         Else
             Days = Days
         End If
-        ' The end index and the output size both use Data's own upper bound, which matches Mydata
-        ' because it was sized from the same bound.
-        Dim OutReal(UBound(Data) - TicTacTec.TA.Library.Core.RsiLookback(Days)) As Double
-        RetC = TicTacTec.TA.Library.Core.Rsi(0, UBound(Data), Mydata, Days, OutBegIdx, OutNbElement, OutReal)
+        ' The end index and the output size both use Mydata's upper bound: Data's own for a
+        ' Double(), the parsed rows for a sheet range, whose 1-based values would add a row.
+        Dim OutReal(UBound(Mydata) - TicTacTec.TA.Library.Core.RsiLookback(Days)) As Double
+        RetC = TicTacTec.TA.Library.Core.Rsi(0, UBound(Mydata), Mydata, Days, OutBegIdx, OutNbElement, OutReal)
         Array.Reverse(OutReal)
         Return OutReal
     End Function

@@ -295,13 +295,13 @@ Partial Public Class TechnicalIndicatorFunctions
         Next
 
         Dim doubleData2 As Array = TechnicalCommonMethods.AnySeriesDoubleData(data2)
-        Dim close2(doubleData2.GetUpperBound(0)) As Double
-        For i As Integer = 0 To UBound(doubleData2)
+        Dim close2(doubleData1.GetUpperBound(0)) As Double
+        For i As Integer = 0 To UBound(doubleData1)
             close2(i) = doubleData2(i, 0)
         Next
 
-        ' Each series is reversed on its own, so after reversal index 0 holds each one's oldest
-        ' row.
+        ' The second series is read for as many rows as the first, so after reversal index 0
+        ' holds the same oldest row of each.
         Array.Reverse(close)
         Array.Reverse(close2)
 
@@ -318,8 +318,8 @@ Partial Public Class TechnicalIndicatorFunctions
         Dim outputData(UBound(doubleData1) - Core.CorrelLookback(defaultOrInput)) As Double
         Dim outRetCode As Core.RetCode
         ' Both inputs are read together up to the first series' upper bound, so the second series
-        ' needs at least as many rows. Both must list the same dates in the same order for the
-        ' pairs to line up after reversal.
+        ' needs at least as many rows. Both must start at the same newest date, in the same order,
+        ' for the pairs to line up after reversal.
         outRetCode = Core.Correl(0, UBound(doubleData1), close, close2, defaultOrInput, Nothing, Nothing, outputData)
         Array.Reverse(outputData)
 

@@ -92,10 +92,10 @@ Partial Public Class TechnicalIndicatorFunctions
         Reverse(dataClose)
 
         Dim volume As Array = TechnicalCommonMethods.VolumeDoubleData(_volume)
-        ' Volume is read from column 0 of its own range and reversed like the closes, so row i of
-        ' each refers to the same bar.
-        Dim dataVolume() As Double = New Double(volume.GetUpperBound(0)) {}
-        For j As Integer = 0 To UBound(volume)
+        ' Volume is read from column 0 of its own range, as many rows as the closes, and reversed
+        ' like them, so row i of each refers to the same bar.
+        Dim dataVolume() As Double = New Double(inClose.GetUpperBound(0)) {}
+        For j As Integer = 0 To UBound(inClose)
             dataVolume(j) = volume(j, 0)
         Next
         Reverse(dataVolume)

@@ -305,12 +305,13 @@ Partial Public Class TechnicalIndicatorFunctions
 
         Dim Volume2 As Array
         Volume2 = TechnicalCommonMethods.VolumeDoubleData(_volume)
-        Dim volume As Double() = New Double(Volume2.GetUpperBound(0)) {}
+        Dim volume As Double() = New Double(Data2.GetUpperBound(0)) {}
         Dim ii As Integer
-        For ii = 0 To UBound(Volume2, 1)
+        For ii = 0 To UBound(Data2, 1)
             volume(ii) = Volume2(ii, 0)
         Next
-        ' Volume is reversed along with the prices so each volume stays aligned with its bar.
+        ' Only the volume rows beside the price rows are read, and they are reversed along with
+        ' the prices so each volume stays aligned with its bar.
         Array.Reverse(volume)
 
         Dim ToTimePeriod As Integer

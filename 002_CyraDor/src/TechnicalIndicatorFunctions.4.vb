@@ -136,11 +136,11 @@ Partial Public Class TechnicalIndicatorFunctions
         Array.Reverse(LowPrices)
         Array.Reverse(ClosePrices)
         ' Volume comes from its own range. That range needs at least as many rows as the price
-        ' range, in the same newest-first order, because the call indexes it up to the price
-        ' range's last row.
+        ' range, in the same newest-first order; only the rows beside the price rows are read, so
+        ' older extra rows do not shift the bars after the reversal.
         Dim tempVolume As Array = TechnicalCommonMethods.VolumeDoubleData(_volume)
-        Dim Volume(tempVolume.GetUpperBound(0)) As Double
-        For i = 0 To UBound(tempVolume)
+        Dim Volume(TemporaryArray.GetUpperBound(0)) As Double
+        For i = 0 To UBound(TemporaryArray)
             Volume(i) = tempVolume(i, 0)
         Next
         Array.Reverse(Volume)
@@ -186,8 +186,8 @@ Partial Public Class TechnicalIndicatorFunctions
         Array.Reverse(LowPrices)
         Array.Reverse(ClosePrices)
         Dim tempVolume As Array = TechnicalCommonMethods.VolumeDoubleData(_volume)
-        Dim Volume(tempVolume.GetUpperBound(0)) As Double
-        For i = 0 To UBound(tempVolume)
+        Dim Volume(TemporaryArray.GetUpperBound(0)) As Double
+        For i = 0 To UBound(TemporaryArray)
             Volume(i) = tempVolume(i, 0)
         Next
         Array.Reverse(Volume)

@@ -433,15 +433,16 @@ Partial Public Class TechnicalIndicatorFunctions
     ''' default values are on, Days is replaced by 30.
     ''' </summary>
     Public Shared Function EMA1(Data As Object, Days As Integer) As Object
-        ' The buffer, the lookback sizing and the end index all come from Data's first dimension.
-        ' The parsed series must have that same row count, or the copy and the TA-Lib range will
-        ' not match.
+        ' The buffer, the lookback sizing and the end index all come from inData: Data's first
+        ' dimension for a Double(), the parsed series' rows otherwise, so a 1-based range value
+        ' array gets no extra row.
         Dim inData As Double() = New Double(Data.GetUpperBound(0)) {}
 
         If TypeOf Data Is Double() Then
             System.Array.Copy(CType(Data, Array), inData, CType(Data, Array).Length)
         Else
             Dim inArray As Array = TechnicalCommonMethods.AnySeriesDoubleData(Data)
+            ReDim inData(UBound(inArray))
 
             For i As Integer = 0 To UBound(inArray)
                 inData(i) = inArray(i, 0)
@@ -459,10 +460,8 @@ Partial Public Class TechnicalIndicatorFunctions
 
         Dim outBegIdx As Integer
         Dim outNBElement As Integer
-        ' The end index is based on Data, not inData. Both describe the same rows only when the
-        ' row counts match.
-        Dim outData As Double() = New Double(UBound(Data) - Core.EmaLookback(DefaultReview)) {}
-        Dim retCode As Core.RetCode = Core.Ema(0, UBound(Data), inData, DefaultReview, outBegIdx, outNBElement, outData)
+        Dim outData As Double() = New Double(UBound(inData) - Core.EmaLookback(DefaultReview)) {}
+        Dim retCode As Core.RetCode = Core.Ema(0, UBound(inData), inData, DefaultReview, outBegIdx, outNBElement, outData)
         Array.Reverse(outData)
         Return outData
     End Function
