@@ -3,6 +3,7 @@ Imports System.Windows.Forms
 Imports System.Xml.Linq
 Imports System.Xml.XPath
 Imports CyraDor
+Imports Newtonsoft.Json.Linq
 Imports Pelteren.Common
 Imports Pelteren.Common.Pelteren.Common.CloudStorage
 
@@ -15,12 +16,14 @@ Imports Pelteren.Common.Pelteren.Common.CloudStorage
 Public Class QuoteMediaTests
     Implements IClassFixture(Of RunningPelterenProgram), IDisposable
 
+    Private Shared ReadOnly SidFile As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "QuoteMedia", "shared_sid_storage.json")
     Private Shared ReadOnly PublicQuoteMedia As Reflection.FieldInfo = GetType(AddinModule).Assembly.GetType("CyraDor.publicvars").GetField("QuoteMedia")
     Private ReadOnly _server As RunningPelterenProgram
     Private ReadOnly _folder As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "quotemedia-" & Guid.NewGuid().ToString("N"))).FullName
     Private ReadOnly _sellers As New List(Of DSQuoteMedia)
     Private ReadOnly _user As String()
     Private ReadOnly _previousQuoteMedia As Object = PublicQuoteMedia.GetValue(Nothing)
+    Private ReadOnly _changedFiles As New Dictionary(Of String, String)
 
     Public Sub New(server As RunningPelterenProgram)
         _server = server
@@ -33,6 +36,9 @@ Public Class QuoteMediaTests
             created.StopStreaming()
         Next
         PublicQuoteMedia.SetValue(Nothing, _previousQuoteMedia)
+        For Each changed In _changedFiles
+            File.WriteAllText(changed.Key, changed.Value)
+        Next
         Directory.Delete(_folder, True)
     End Sub
 
@@ -60,6 +66,21 @@ Public Class QuoteMediaTests
     Private Function Data(method As String, path As String) As IEnumerable(Of XElement)
         Return XDocument.Load(System.IO.Path.Combine(_server.Data, "quotemedia", method & ".xml")).Root.XPathSelectElements("results[@symbol='MSFT']/" & path)
     End Function
+
+    ' The path of a data file of the replacement that the test changes; the file is put back when the test ends.
+    Private Function DataFile(name As String) As String
+        Dim file = System.IO.Path.Combine(_server.Data, "quotemedia", name)
+        If Not _changedFiles.ContainsKey(file) Then _changedFiles(file) = System.IO.File.ReadAllText(file)
+        Return file
+    End Function
+
+    ' Adds to the data file of a method the results for one more symbol.
+    Private Sub AddResults(method As String, symbol As String, ParamArray elements As XElement())
+        Dim file = DataFile(method & ".xml")
+        Dim document = XDocument.Load(file)
+        document.Root.Add(New XElement("results", New XAttribute("symbol", symbol), elements))
+        document.Save(file)
+    End Sub
 
     Private Shared Function Number(text As String) As Double
         Return Double.Parse(text, CultureInfo.InvariantCulture)
@@ -236,6 +257,62 @@ Public Class QuoteMediaTests
         Assert.Equal(0.025, seller.GetFromCache("pct", "changePERCENT"))
         Assert.Equal(2.5, seller.GetFromCache("pct", "change"))
         Assert.Equal("n/a", seller.GetFromCache("pct", "percentnote"))
+    End Sub
+
+    ' Each property the function names is found once, however deep it sits and however many of the function's paths
+    ' the answer holds.
+    <Fact>
+    Public Sub GetRelevantJPropertiesFindsEachPropertyOnce()
+        Dim answer = JObject.Parse("{""results"": {""quote"": {""symbolstring"": ""MSFT"", ""pricedata"": {""last"": {""value"": 415.9}}, ""fundamental"": {""pe"": {""value"": 35.2}}}}}")
+        Dim found = Seller().GetRelevantJProperties(answer, New DataSellerFunction("getQuotes", {"results/quote/pricedata", "results/quote/fundamental"}, {"symbolstring", "value"}))
+        Assert.Equal({"symbolstring:MSFT", "value:415.9", "value:35.2"}, found.Select(Function(p) p.Name & ":" & p.Value.ToString()))
+    End Sub
+
+    ' A value with characters that have a meaning in an address (here an ampersand) reaches the service as typed.
+    <Fact>
+    Public Sub ArgumentValuesReachTheServiceAsTyped()
+        Dim history = Data("getHistory", "history").First()
+        AddResults("getHistory", "AT&T", history)
+        Dim table = Seller().GetList("getHistory", "symbol", "AT&T")
+        Assert.Equal(history.<eoddata>.Select(Function(e) e.@date), table.AsEnumerable().Select(Function(r) r.Field(Of String)("date")))
+    End Sub
+
+    ' A bar the service sends without its volume is an error, not a bar with volume 0.
+    <Fact>
+    Public Sub ABarWithoutItsVolumeIsAnError()
+        Dim intervals = Data("getIntervals", "intraday/interval").Take(2).Select(Function(i) New XElement(i)).ToArray()
+        intervals(1).<sharevolume>.Remove()
+        AddResults("getIntervals", "NOVOL", New XElement("intraday", New XAttribute("symbolstring", "NOVOL"), intervals))
+        Assert.Throws(Of InvalidCastException)(Sub() Seller().GetOhlcHistory("NOVOL", 1))
+    End Sub
+
+    ' A group call whose quote request fails (the service answers with an error) still starts the stream again.
+    <Fact>
+    Public Sub AFailedGroupCallStartsTheStreamAgain()
+        Dim seller = Me.Seller()
+        seller.QueueRTDSymbols("MSFT")
+        seller.StartStreaming()
+        File.WriteAllText(DataFile("getQuotes.xml"), "<data>")
+        seller.APICallWaitListAdd("MSFT")
+        Assert.False(seller.RunGroupCall())
+        Dim stamps As New HashSet(Of Object), until = Date.Now.AddSeconds(15)
+        Do While stamps.Count < 2 AndAlso Date.Now < until
+            Dim stamp = seller.RTDCacheGet("MSFT", "timestamp")
+            If stamp IsNot Nothing Then stamps.Add(stamp)
+            Application.DoEvents()
+            Thread.Sleep(50)
+        Loop
+        Assert.Equal(2, stamps.Count)
+    End Sub
+
+    ' A new user signs in and gets the data while the shared sid file is empty, as when another Excel is writing it.
+    <Fact>
+    Public Sub ASignInWhileTheSharedSidFileIsEmptyGetsTheData()
+        Dim user = "user" & Guid.NewGuid().ToString("N")
+        File.AppendAllText(DataFile("users.csv"), $"{user},{user}-pass{vbLf}")
+        File.WriteAllText(SidFile, "")
+        Dim table = Seller(Options(user, user & "-pass")).GetList("getHistory", "symbol", "MSFT")
+        Assert.Equal(Data("getHistory", "history/eoddata").Select(Function(e) e.@date), table.AsEnumerable().Select(Function(r) r.Field(Of String)("date")))
     End Sub
 
 End Class

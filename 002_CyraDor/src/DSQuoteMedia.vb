@@ -225,13 +225,15 @@ Public Class DSQuoteMedia
                 End If
 
                 ' The stream is stopped before each group's batch fetch and started again
-                ' afterwards, so it restarts once per wait-list key. If the fetch throws,
-                ' StartStreaming is not reached and the stream stays stopped.
+                ' afterwards, so it restarts once per wait-list key. It is started again even
+                ' when the fetch throws.
                 StopStreaming()
 
-                GetQuotesToCache(PieSymbolSets) 'Send to cache
-
-                StartStreaming()
+                Try
+                    GetQuotesToCache(PieSymbolSets) 'Send to cache
+                Finally
+                    StartStreaming()
+                End Try
 
             Next
 
@@ -294,7 +296,7 @@ Public Class DSQuoteMedia
         Dim xDoc As New XmlDocument
         Dim sid As String = _authenticationProvider.GetSid()
         ' A new SID is requested from the shared authentication provider on every call.
-        Dim url As String = String.Format("{0}getQuotes.xml?webmasterId={1}&sid={2}&symbols={3}", ApiUrl, My.Settings.qm_webmaster_id, sid, String.Join(",", symbols))
+        Dim url As String = String.Format("{0}getQuotes.xml?webmasterId={1}&sid={2}&symbols={3}", ApiUrl, My.Settings.qm_webmaster_id, sid, String.Join(",", symbols.Select(Function(x) HttpUtility.UrlEncode(x))))
 
         xDoc.Load(GetSecureXDocument(url).CreateReader())
 
@@ -365,14 +367,15 @@ Public Class DSQuoteMedia
         'Fix for new SSL/TLS security settings by vendor
         ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
 
-        Dim client As New WebClient()
+        Using client As New WebClient()
 
-        client.Headers.Add("Content-Type", "application/xml")
+            client.Headers.Add("Content-Type", "application/xml")
 
-        Using stream As System.IO.Stream = client.OpenRead(url)
-            ' The response stream is closed when the Using block ends, after the whole document
-            ' has been loaded into memory.
-            Return XDocument.Load(stream)
+            Using stream As System.IO.Stream = client.OpenRead(url)
+                ' The response stream is closed when the Using block ends, after the whole document
+                ' has been loaded into memory.
+                Return XDocument.Load(stream)
+            End Using
         End Using
 
     End Function
@@ -607,7 +610,8 @@ Public Class DSQuoteMedia
         AsyncWorker.EnsureSynchronizationContextExists()
         ' The Integer timeFrame is converted to text to fit the String ParamArray of GetList.
         Dim dataTable As DataTable = GetList("getIntervals", "symbol", symbol, "interval", timeFrame)
-        If dataTable Is Nothing Then
+        ' A failed request comes back as GetList's one-row Error table, which holds no bars.
+        If dataTable Is Nothing OrElse dataTable.Columns.Contains("Error") Then
             Return Nothing
         Else
             Return dataTable.AsEnumerable().[Select](Function(x) New OpenHighLowCloseModel(x)).ToArray

@@ -37,7 +37,7 @@ Public MustInherit Class DataSeller
                 If j = timecol Then
                     ReturnArray(i, j) = datetimevalue(row(j).ToString)
                 Else
-                    ReturnArray(i, j) = If(row(j), Errval)
+                    ReturnArray(i, j) = If(IsDBNull(row(j)), Errval, row(j))
                 End If
             Next
         Next
@@ -198,10 +198,9 @@ Public MustInherit Class DataSeller
 
 #Region "Parsing Functions"
     ''' <summary>
-    ''' Each path in RelevantNodes, such as "a/b", is first checked for existence. Each path that
-    ''' resolves triggers a full scan of the object for property names in RelevantAttributes. With
-    ''' several resolving paths, the result can repeat properties. On any error this returns
-    ''' Nothing, not an empty array.
+    ''' Each path in RelevantNodes, such as "a/b", is first checked for existence. The first path
+    ''' that resolves triggers one full scan of the object for property names in
+    ''' RelevantAttributes. On any error this returns Nothing, not an empty array.
     ''' </summary>
     Public Function GetRelevantJProperties(jsonObj As JObject, func As DataSellerFunction) As JProperty()
         Try
@@ -218,6 +217,7 @@ Public MustInherit Class DataSeller
                     For Each currentNode In jsonObj.Children(Of JProperty).ToArray
                         GetRelevantJProperties(currentNode, func, result)
                     Next
+                    Exit For
                 End If
             Next
 
@@ -247,7 +247,9 @@ Public MustInherit Class DataSeller
             For Each child In child1
                 GetRelevantJProperties(child, func, list)
             Next
-            For Each child In jsonObj.Children(Of JToken).ToArray
+            ' Property children were visited by the loop above; only the others (values, array
+            ' items) are visited here, so each property is reached once.
+            For Each child In jsonObj.Children(Of JToken).Where(Function(x) Not TypeOf x Is JProperty).ToArray
                 GetRelevantJProperties(child, func, list)
             Next
         End If

@@ -2,6 +2,7 @@ Imports System.Collections.Generic
 Imports System.Data
 Imports System.Linq
 Imports System.Net
+Imports System.Web
 Imports System.Xml
 Imports Pelteren.Common
 
@@ -126,10 +127,10 @@ Public Class DefaultSelmeRenRequest
     Private Function GetRequestUrl(method As String) As String
 
         Dim args = String.Empty
-        ' Arguments go into the URL in dictionary order, "method" included. For example:
-        ' ...getHistory.xml?webmasterId=W&sid=S&method=getHistory&symbol=X
+        ' Arguments go into the URL in dictionary order, "method" included, each value URL-encoded.
+        ' For example: ...getHistory.xml?webmasterId=W&sid=S&method=getHistory&symbol=X
         For Each argument As KeyValuePair(Of String, String) In _arguments
-            args += $"&{argument.Key}={argument.Value}"
+            args += $"&{argument.Key}={HttpUtility.UrlEncode(argument.Value)}"
         Next
 
         Dim sid = _authenticationProvider.GetSid()

@@ -43,6 +43,8 @@ Public Class OpenHighLowCloseModel
             Close = row.Field(Of Double)("close")
             Volume = row.Field(Of Double)("sharevolume")
         Catch ex As Exception
+            ' A row without a price or volume is no bar; the caller gets the error, not zeros.
+            Throw
         End Try
     End Sub
 End Class

@@ -29,14 +29,15 @@ Public Class QouteMediaAuthenticationProviderShareSidDecorator
     Private lastSessionValidationTime As DateTime = DateTime.Now
 
     ''' <summary>
-    ''' !! Critical section - no thread safe!!!
+    ''' !! Critical section - shared by all instances; change it only under <see cref="_fileLock"/>
     ''' </summary>
     Private Shared sidCache As Dictionary(Of String, UserSessionInfo) = New Dictionary(Of String, UserSessionInfo)()
 
     ''' <summary>
-    ''' Protects <see cref="sidCache"/> dictionary (critical section) from access violation by different thread
+    ''' Protects <see cref="sidCache"/> dictionary (critical section) from access violation by different thread,
+    ''' shared like the dictionary so that every instance takes the same lock
     ''' </summary>
-    Private _fileLock As Object = New Object()
+    Private Shared _fileLock As Object = New Object()
 
     Public Sub New(originalProvider As IAuthenticationProvider,
                    applicationOptions As IApplicationOptions)
@@ -94,7 +95,9 @@ Public Class QouteMediaAuthenticationProviderShareSidDecorator
         ' Removing the entry forces a new login below.
         If (sidCache.ContainsKey(key) AndAlso (DateTime.Now - lastSessionValidationTime).TotalMilliseconds > MaxWaitMiliSeconds AndAlso Not IsSessionValid()) Then
             'Clear invalid session
-            sidCache.Remove(key)
+            SyncLock _fileLock
+                sidCache.Remove(key)
+            End SyncLock
         End If
 
         If (Not sidCache.ContainsKey(key) OrElse sidCache(key).ExpiredAt <= DateTime.Now) Then
@@ -110,13 +113,19 @@ Public Class QouteMediaAuthenticationProviderShareSidDecorator
         ' If the wrapped provider throws, the cache and the file stay unchanged.
         Dim newSid As String = _originalProvider.ForceAuthenticate()
 
-        If (sidCache.ContainsKey(key)) Then
-            sidCache(key) = New UserSessionInfo(newSid)
-        Else
-            sidCache.Add(key, New UserSessionInfo(newSid))
-        End If
+        ' Reloaded first, so that the file written below keeps the sessions other instances stored;
+        ' under the lock, so that no other thread replaces the cache before it is written.
+        SyncLock _fileLock
+            RestoreCacheFromFile()
 
-        StoreCacheToFile()
+            If (sidCache.ContainsKey(key)) Then
+                sidCache(key) = New UserSessionInfo(newSid)
+            Else
+                sidCache.Add(key, New UserSessionInfo(newSid))
+            End If
+
+            StoreCacheToFile()
+        End SyncLock
 
         Return newSid
     End Function
@@ -166,7 +175,8 @@ Public Class QouteMediaAuthenticationProviderShareSidDecorator
 
                     Using reader = New StreamReader(SharedStorageFilePath)
                         Dim json As String = reader.ReadToEnd()
-                        sidCache = JsonConvert.DeserializeObject(Of Dictionary(Of String, UserSessionInfo))(json)
+                        ' An empty file (another instance is writing it) leaves the cache as it is.
+                        sidCache = If(JsonConvert.DeserializeObject(Of Dictionary(Of String, UserSessionInfo))(json), sidCache)
                     End Using
                 End SyncLock
             Catch ex As Exception
@@ -188,7 +198,7 @@ Public Class QouteMediaAuthenticationProviderShareSidDecorator
                 LockStorageFile()
 
                 ' FileMode.Create truncates the file, so it ends up holding exactly this process's
-                ' dictionary.
+                ' dictionary, which ForceAuthenticate has just reloaded from the file.
                 Using stream = File.Open(SharedStorageFilePath, FileMode.Create)
                     Using writter As New StreamWriter(stream)
                         Dim json As String = JsonConvert.SerializeObject(sidCache, Formatting.Indented)
