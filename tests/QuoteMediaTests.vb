@@ -310,6 +310,7 @@ Public Class QuoteMediaTests
     Public Sub ASignInWhileTheSharedSidFileIsEmptyGetsTheData()
         Dim user = "user" & Guid.NewGuid().ToString("N")
         File.AppendAllText(DataFile("users.csv"), $"{user},{user}-pass{vbLf}")
+        Directory.CreateDirectory(Path.GetDirectoryName(SidFile))
         File.WriteAllText(SidFile, "")
         Dim table = Seller(Options(user, user & "-pass")).GetList("getHistory", "symbol", "MSFT")
         Assert.Equal(Data("getHistory", "history/eoddata").Select(Function(e) e.@date), table.AsEnumerable().Select(Function(r) r.Field(Of String)("date")))
