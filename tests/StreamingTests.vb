@@ -69,9 +69,9 @@ Public Class StreamingTests
         Return Double.Parse(text, CultureInfo.InvariantCulture)
     End Function
 
-    ' Runs the message loop until the condition holds, for at most 15 seconds.
-    Private Shared Function WaitFor(condition As Func(Of Boolean)) As Boolean
-        Dim until = Date.Now.AddSeconds(15)
+    ' Runs the message loop until the condition holds, for at most 15 seconds (or the given seconds).
+    Private Shared Function WaitFor(condition As Func(Of Boolean), Optional seconds As Integer = 15) As Boolean
+        Dim until = Date.Now.AddSeconds(seconds)
         Do
             If condition() Then Return True
             Application.DoEvents()
@@ -233,6 +233,68 @@ Public Class StreamingTests
         Assert.Equal(Number(tick("change")), seller.RTDCacheGet("MSFT", "change"))
     End Sub
 
+    ' The garbage collector (a pass every 10 seconds) subscribes a symbol queued while streaming, also after a call
+    ' that had nothing to do: a Subscribe of symbols already online, an unsubscribe of all with none left.
+    <Fact>
+    Public Sub QueuedSymbolsAreSubscribedAfterCallsWithNothingToDo()
+        Dim seller = Me.Seller()
+        Dim client As IRtdClient = GetType(DSQuoteMedia).GetField("_rtdClient", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(seller)
+        seller.QueueRTDSymbols("MSFT")
+        seller.StartStreaming()
+        Assert.True(WaitFor(Function() seller.GetRtdSymbolStatus("MSFT") = SymbolStatus.Online))
+        client.Subscribe("MSFT")
+        seller.QueueRTDSymbols("AAPL")
+        Assert.True(WaitFor(Function() seller.GetRtdSymbolStatus("AAPL") = SymbolStatus.Online, 25), "after a Subscribe of online symbols")
+        seller.RTDUnsubscribeAll()
+        seller.RTDUnsubscribeAll()
+        seller.QueueRTDSymbols("AAPL")
+        Assert.True(WaitFor(Function() seller.GetRtdSymbolStatus("AAPL") = SymbolStatus.Online, 25), "after an unsubscribe of none")
+    End Sub
+
+    ' Stopped and started again, the cache loads what is subscribed; disposed while a pass fetches history (where a
+    ' fetch pumps messages, e.g. a form closing), the pass ends without an error.
+    <Fact>
+    Public Sub TheCacheUpdatesAfterARestartAndEndsQuietlyWhenDisposedInAPass()
+        Dim key As New CandleStickKey("X", 1)
+        Dim cache As New CandleAutoUpdatingCache(New Recorded With {.Now = Date.Now})
+        cache.Subscribe(key)
+        cache.StartUpdate()
+        cache.StopUpdate()
+        cache.StartUpdate()
+        Try
+            Assert.True(WaitFor(Function() cache.GetValue(key) IsNot Nothing))
+        Finally
+            cache.Dispose()
+        End Try
+        Dim history = New Recorded With {.Now = Date.Now}
+        Dim disposed As New CandleAutoUpdatingCache(history)
+        Dim fetched = False
+        history.Fetching = Sub()
+                               fetched = True
+                               disposed.Dispose()
+                           End Sub
+        disposed.Subscribe(key)
+        disposed.StartUpdate()
+        Assert.True(WaitFor(Function() fetched))
+    End Sub
+
+    ' Removing an indicator lets go of its candles, unless another indicator still reads them.
+    <Fact>
+    Public Sub RemovingAnIndicatorUnsubscribesItsCandles()
+        Dim history = New Recorded With {.Now = Date.Now}
+        Dim cache As New CandleAutoUpdatingCache(history)
+        Dim container = GetType(AddinModule).Assembly.GetType("CyraDor.IndicatorContainer")
+        container.GetMethod("InitIndicators").Invoke(Nothing, {cache, New IndicatorFactory(history, cache)})
+        Dim act = Sub(method As String, name As String) container.GetMethod(method).Invoke(Nothing, {name, New String() {"X", "5", "3"}})
+        act("GetIndicator", "SimpleMovingAverage")
+        act("GetIndicator", "ExponentialMovingAverage")
+        act("RemoveIndicator", "SimpleMovingAverage")
+        Assert.True(cache.Contains(New CandleStickKey("X", 5)))
+        act("RemoveIndicator", "ExponentialMovingAverage")
+        Assert.False(cache.Contains(New CandleStickKey("X", 5)))
+        cache.Dispose()
+    End Sub
+
     ' The cache's candles start on their interval: history bars stamped within their minute, and the current candle
     ' from the stream's time. A symbol with no history leaves the other keys loading.
     <Fact>
@@ -256,13 +318,15 @@ Public Class StreamingTests
     End Sub
 
     ' A data seller with 1-minute bars of X over the last 20 minutes, each stamped 17 seconds into its minute, and X's
-    ' current quote at Now; no history for other symbols.
+    ' current quote at Now; no history for other symbols. Fetching, if set, runs at each history fetch.
     Private Class Recorded
         Implements IDataSeller
 
         Public Now As Date
+        Public Fetching As Action
 
         Public Function GetOhlcHistory(symbol As String, timeFrame As Integer) As OpenHighLowCloseModel() Implements IDataSeller.GetOhlcHistory
+            Fetching?.Invoke()
             If symbol <> "X" Then Return Nothing
             Dim minute = Now.AddTicks(-(Now.Ticks Mod TimeSpan.TicksPerMinute))
             Return Enumerable.Range(1, 20).Reverse().Select(Function(k) New OpenHighLowCloseModel(minute.AddMinutes(-k).AddSeconds(17), 10 + k, 11 + k, 9 + k, 10.5 + k, 100)).ToArray()

@@ -60,7 +60,8 @@ Public Class CandleAutoUpdatingCache
 
         suppressUpdating = False
 
-        ' The timer is created only once; later calls only clear the suppress flag.
+        ' The timer is created when there is none, on the first call or after StopUpdate; otherwise
+        ' later calls only clear the suppress flag.
         If UpdateTimer Is Nothing Then
             UpdateTimer = New Timer
             UpdateTimer.Interval = 1000
@@ -75,6 +76,7 @@ Public Class CandleAutoUpdatingCache
         suppressUpdating = True
         If UpdateTimer IsNot Nothing Then
             UpdateTimer.Dispose()
+            UpdateTimer = Nothing
         End If
     End Sub
 
@@ -226,6 +228,9 @@ Public Class CandleAutoUpdatingCache
     ''' </summary>
     Public Sub Dispose() Implements IDisposable.Dispose
 
+        ' Set first, so a pass that is running stops after its current key and does not restart
+        ' the timer.
+        suppressUpdating = True
         If UpdateTimer IsNot Nothing Then
             UpdateTimer.Stop()
             UpdateTimer.Dispose()

@@ -20,35 +20,44 @@ Module IndicatorContainer
     Public Function GetIndicator(ByVal indicatorName As String, ByVal ParamArray params As String()) As IIndicator
         Dim _indicator As IIndicator = _factory.CreateIndicator(indicatorName, params)
         If _indicator Is Nothing Then Return Nothing
-        ' An equal request returns the existing instance and the new one is discarded. The cache
-        ' subscription made by the factory remains.
-        Dim result As IIndicator = _container.FirstOrDefault(Function(x) x.Equals(_indicator))
-        ' When the limit refuses a new symbol, result is Nothing and so is the return value.
-        If result Is Nothing AndAlso Not IsLimitExceeded(_indicator) Then
-            _container.Add(_indicator)
+        ' The list is locked because UpdateIndicators runs on a thread-pool thread.
+        SyncLock _container
+            ' An equal request returns the existing instance and the new one is discarded. The cache
+            ' subscription made by the factory remains.
+            Dim result As IIndicator = _container.FirstOrDefault(Function(x) x.Equals(_indicator))
+            ' When the limit refuses a new symbol, result is Nothing and so is the return value.
+            If result Is Nothing AndAlso Not IsLimitExceeded(_indicator) Then
+                _container.Add(_indicator)
 
-            If UpdateTimer Is Nothing Then
-                UpdateTimer = New Timer
-                UpdateTimer.Interval = 1000
-                ' System.Timers raises Elapsed on a thread-pool thread, not on the UI thread that
-                ' runs the cache's Tick handler.
-                AddHandler UpdateTimer.Elapsed, AddressOf UpdateIndicators
-                UpdateTimer.Start()
+                If UpdateTimer Is Nothing Then
+                    UpdateTimer = New Timer
+                    UpdateTimer.Interval = 1000
+                    ' System.Timers raises Elapsed on a thread-pool thread, not on the UI thread that
+                    ' runs the cache's Tick handler.
+                    AddHandler UpdateTimer.Elapsed, AddressOf UpdateIndicators
+                    UpdateTimer.Start()
+                End If
+                Return _indicator
             End If
-            Return _indicator
-        End If
 
-        Return result
+            Return result
+        End SyncLock
     End Function
 
     Public Sub RemoveIndicator(ByVal indicatorName As String, ByVal ParamArray params As String())
-        ' The factory call also subscribes the candle key. Keys are unsubscribed only when
-        ' UpdateIndicators drops an inactive indicator.
+        ' The factory call also subscribes the candle key, so the key is unsubscribed here unless
+        ' another indicator still uses it.
         Dim _indicator = _factory.CreateIndicator(indicatorName, params)
-        Dim result As IIndicator = _container.FirstOrDefault(Function(x) x.Equals(_indicator))
-        If result IsNot Nothing Then
-            _container.Remove(result)
-        End If
+        If _indicator Is Nothing Then Return
+        SyncLock _container
+            Dim result As IIndicator = _container.FirstOrDefault(Function(x) x.Equals(_indicator))
+            If result IsNot Nothing Then
+                _container.Remove(result)
+            End If
+            If Not _container.Any(Function(x) x.Symbol = _indicator.Symbol AndAlso x.Interval = _indicator.Interval) Then
+                _cache.Unsubscribe(New CandleStickKey(_indicator.Symbol, _indicator.Interval))
+            End If
+        End SyncLock
     End Sub
 
     Public Sub StopIndicatorsUpdate()
@@ -84,7 +93,9 @@ Module IndicatorContainer
         End If
 
         If _container IsNot Nothing Then
-            _container.Clear()
+            SyncLock _container
+                _container.Clear()
+            End SyncLock
         End If
 
         If _cache IsNot Nothing Then
@@ -98,19 +109,22 @@ Module IndicatorContainer
         UpdateTimer.Stop()
         Try
             ' Iterates a copy because inactive indicators are removed from the list during the
-            ' loop.
-            For Each i In _container.ToList()
-                If i.IsActive Then
-                    i.Update()
-                Else
-                    _container.Remove(i)
-                    _cache.Unsubscribe(New CandleStickKey(i.Symbol, i.Interval))
-                End If
-            Next
+            ' loop. The list is locked against worksheet calls on the UI thread.
+            SyncLock _container
+                For Each i In _container.ToList()
+                    If i.IsActive Then
+                        i.Update()
+                    Else
+                        _container.Remove(i)
+                        _cache.Unsubscribe(New CandleStickKey(i.Symbol, i.Interval))
+                    End If
+                Next
+            End SyncLock
         Catch ex As Exception
             Logging.LogMessageToFile(ex)
         End Try
-        UpdateTimer.Start()
+        ' Not restarted when StopIndicatorsUpdate or DisposeIndicators ran during the pass.
+        If Not suppressUpdating Then UpdateTimer.Start()
     End Sub
 
 

@@ -29,7 +29,8 @@ Public Class QuoteMediaRtdClient
     Private suppressStreaming As Boolean
 
     ''' <summary>
-    ''' String dictionary containing the subscribed symbol
+    ''' String dictionary containing the subscribed symbol. It is locked wherever it is used, since
+    ''' callers and the timer threads change it.
     ''' </summary>
     Private ReadOnly RTDSymbols As Dictionary(Of String, SymbolInfo)
 
@@ -211,13 +212,17 @@ Public Class QuoteMediaRtdClient
             ' offline symbols.
             Me.IsRefreshing = True
 
+            ' Exit Try, so the garbage collector timer is resumed below.
             If (Me.RTDClient Is Nothing) Then
                 Me.IsRefreshing = False
-                Return
+                Exit Try
             End If
 
             ' Request a subscription refresh
-            Dim currentSymbols As String() = Me.RTDSymbols.Select(Function(x) x.Key).ToArray()
+            Dim currentSymbols As String()
+            SyncLock Me.RTDSymbols
+                currentSymbols = Me.RTDSymbols.Select(Function(x) x.Key).ToArray()
+            End SyncLock
             ' Keys are copied first because Clear empties RTDSymbols. Subscribe adds back only
             ' symbols the server reports, and it does nothing unless the client state is Open.
             Me.Clear()
@@ -228,8 +233,10 @@ Public Class QuoteMediaRtdClient
             Me.IsRefreshing = False
         Catch ex As Exception
 
-            Dim ids As IEnumerable(Of String) = Me.RTDSymbols.Select(Function(x) String.Format("{0} - {1}", x.Key, x.Value))
-            Logging.LogMessageToFile(ex, String.Format("RTDSymbols = '{0}'", String.Join(";", ids)))
+            SyncLock Me.RTDSymbols
+                Dim ids As IEnumerable(Of String) = Me.RTDSymbols.Select(Function(x) String.Format("{0} - {1}", x.Key, x.Value))
+                Logging.LogMessageToFile(ex, String.Format("RTDSymbols = '{0}'", String.Join(";", ids)))
+            End SyncLock
 
             Me.IsRefreshing = False
         End Try
@@ -269,29 +276,32 @@ Public Class QuoteMediaRtdClient
         End If
 
         Try
+            ' Exit Try here and below, so the timers are resumed after the Try.
             If Me.RTDClient Is Nothing Then
-                Return
+                Exit Try
             End If
 
             Dim gatheredSymbols As List(Of String) = New List(Of String)
 
             ' Gathering symbols to subscribe to
-            For Each symbol As String In symbols
+            SyncLock Me.RTDSymbols
+                For Each symbol As String In symbols
 
-                ' Transform to upper case letters
-                Dim upperSymbol As String = symbol.ToUpper()
+                    ' Transform to upper case letters
+                    Dim upperSymbol As String = symbol.ToUpper()
 
-                ' Filter not subscribed symbols
-                If Not (Me.RTDSymbols.ContainsKey(upperSymbol)) OrElse Me.RTDSymbols(upperSymbol).Status = SymbolStatus.Offline Then
-                    ' Only new or Offline symbols are sent. Online, Rejected and Invalid ones are
-                    ' not requested again.
-                    gatheredSymbols.Add(upperSymbol)
-                End If
-            Next
+                    ' Filter not subscribed symbols
+                    If Not (Me.RTDSymbols.ContainsKey(upperSymbol)) OrElse Me.RTDSymbols(upperSymbol).Status = SymbolStatus.Offline Then
+                        ' Only new or Offline symbols are sent. Online, Rejected and Invalid ones are
+                        ' not requested again.
+                        gatheredSymbols.Add(upperSymbol)
+                    End If
+                Next
+            End SyncLock
 
             ' Checking whether there are symbols to subscribe to
             If Not (gatheredSymbols.Any()) Then
-                Return
+                Exit Try
             End If
 
             ' Subscribing to the not yet subscribed symbols
@@ -337,21 +347,25 @@ Public Class QuoteMediaRtdClient
     ''' pass subscribes them. Symbols already present are ignored.
     ''' </summary>
     Public Sub Queue(ParamArray symbols As String()) Implements IRtdClient.Queue
-        For Each symbol As String In symbols
+        SyncLock Me.RTDSymbols
+            For Each symbol As String In symbols
 
-            ' Transform to upper case letters
-            Dim upperSymbol As String = symbol.ToUpper()
+                ' Transform to upper case letters
+                Dim upperSymbol As String = symbol.ToUpper()
 
-            ' Checking if symbol is already subscribed
-            If Not (Me.RTDSymbols.ContainsKey(upperSymbol)) Then
-                Me.RTDSymbols.Add(upperSymbol, New SymbolInfo())
-            End If
-        Next
+                ' Checking if symbol is already subscribed
+                If Not (Me.RTDSymbols.ContainsKey(upperSymbol)) Then
+                    Me.RTDSymbols.Add(upperSymbol, New SymbolInfo())
+                End If
+            Next
+        End SyncLock
     End Sub
 
     Public Function IsQueueed(symbol As String) As Boolean Implements IRtdClient.IsQueueed
         Dim upperSymbol As String = symbol.ToUpper()
-        Return Me.RTDSymbols.ContainsKey(upperSymbol)
+        SyncLock Me.RTDSymbols
+            Return Me.RTDSymbols.ContainsKey(upperSymbol)
+        End SyncLock
     End Function
 
     ''' <summary>
@@ -361,11 +375,13 @@ Public Class QuoteMediaRtdClient
     Public Sub SubmitRequest(symbol As String) Implements IRtdClient.SubmitRequest
         Dim upperSymbol As String = symbol.ToUpper()
 
-        If (Me.RTDSymbols.ContainsKey(upperSymbol)) Then
-            Me.RTDSymbols(upperSymbol).SubmitUpdate()
-        Else
-            Me.Queue(symbol)
-        End If
+        SyncLock Me.RTDSymbols
+            If (Me.RTDSymbols.ContainsKey(upperSymbol)) Then
+                Me.RTDSymbols(upperSymbol).SubmitUpdate()
+            Else
+                Me.Queue(symbol)
+            End If
+        End SyncLock
     End Sub
 
 
@@ -391,15 +407,17 @@ Public Class QuoteMediaRtdClient
             End If
 
             ' Removing the symbols
-            For Each symbol As String In symbols
-                Dim upperSymbol As String = symbol.ToUpper()
+            SyncLock Me.RTDSymbols
+                For Each symbol As String In symbols
+                    Dim upperSymbol As String = symbol.ToUpper()
 
-                If Me.RTDSymbols.ContainsKey(upperSymbol) Then
-                    ' Values in RTDCache are kept, so HasValue and GetValue still return the last
-                    ' quote after removal.
-                    Me.RTDSymbols.Remove(upperSymbol)
-                End If
-            Next
+                    If Me.RTDSymbols.ContainsKey(upperSymbol) Then
+                        ' Values in RTDCache are kept, so HasValue and GetValue still return the last
+                        ' quote after removal.
+                        Me.RTDSymbols.Remove(upperSymbol)
+                    End If
+                Next
+            End SyncLock
         Catch ex As Exception
             Logging.LogMessageToFile(ex)
         End Try
@@ -422,13 +440,16 @@ Public Class QuoteMediaRtdClient
         End If
 
         Try
-            ' Works on a snapshot of the keys. With no symbols it returns before any server call.
-            ' If Unsubscribe throws, RTDSymbols is left as it was.
-            Dim collections As KeyValuePair(Of String, SymbolInfo)() = Me.RTDSymbols.ToArray()
+            ' Works on a snapshot of the keys. With no symbols it leaves the Try before any server
+            ' call. If Unsubscribe throws, RTDSymbols is left as it was.
+            Dim collections As KeyValuePair(Of String, SymbolInfo)()
+            SyncLock Me.RTDSymbols
+                collections = Me.RTDSymbols.ToArray()
+            End SyncLock
             Dim currentSymbols As String() = collections.Select(Function(x) x.Key).ToArray()
 
             If Not (currentSymbols.Any()) Then
-                Return
+                Exit Try
             End If
 
             ' Unsubscribing
@@ -436,7 +457,9 @@ Public Class QuoteMediaRtdClient
                 Me.RTDClient.Unsubscribe(currentSymbols, Me.RTDTypes)
             End If
 
-            Me.RTDSymbols.Clear()
+            SyncLock Me.RTDSymbols
+                Me.RTDSymbols.Clear()
+            End SyncLock
         Catch ex As Exception
             Logging.LogMessageToFile(ex)
         End Try
@@ -501,7 +524,9 @@ Public Class QuoteMediaRtdClient
     Public Function GetSymbolStatus(symbol As String) As SymbolStatus Implements IRtdClient.GetSymbolStatus
         Dim upperSymbol As String = symbol.ToUpper()
 
-        Return If(Me.RTDSymbols.ContainsKey(upperSymbol), Me.RTDSymbols(upperSymbol).Status, SymbolStatus.Offline)
+        SyncLock Me.RTDSymbols
+            Return If(Me.RTDSymbols.ContainsKey(upperSymbol), Me.RTDSymbols(upperSymbol).Status, SymbolStatus.Offline)
+        End SyncLock
     End Function
 
 
@@ -656,7 +681,10 @@ Public Class QuoteMediaRtdClient
 
 
         Try
-            Dim collections As KeyValuePair(Of String, SymbolInfo)() = Me.RTDSymbols.ToArray()
+            Dim collections As KeyValuePair(Of String, SymbolInfo)()
+            SyncLock Me.RTDSymbols
+                collections = Me.RTDSymbols.ToArray()
+            End SyncLock
 
             'Checking if there are symbols queued
             If collections.Any() Then
@@ -686,8 +714,9 @@ Public Class QuoteMediaRtdClient
                     End If
 
                 End If
+                ' Symbols unsubscribed above are still in the snapshot and are left out.
                 Dim offlineSymbols As String() = (From x In collections
-                                                  Where (x.Value.Status = SymbolStatus.Offline)
+                                                  Where (x.Value.Status = SymbolStatus.Offline AndAlso Me.IsQueueed(x.Key))
                                                   Select x.Key).ToArray()
 
                 'Resubscribing to not subscribed symbols if not already refreshing
@@ -765,11 +794,13 @@ Public Class QuoteMediaRtdClient
     Private Sub SetSymbolStatus(symbol As String, status As SymbolStatus)
         Dim upperSymbol As String = symbol.ToUpper()
 
-        If Not (Me.RTDSymbols.ContainsKey(upperSymbol)) Then
-            Me.RTDSymbols.Add(upperSymbol, New SymbolInfo(status))
-        Else
-            Me.RTDSymbols(upperSymbol).Status = status
-        End If
+        SyncLock Me.RTDSymbols
+            If Not (Me.RTDSymbols.ContainsKey(upperSymbol)) Then
+                Me.RTDSymbols.Add(upperSymbol, New SymbolInfo(status))
+            Else
+                Me.RTDSymbols(upperSymbol).Status = status
+            End If
+        End SyncLock
     End Sub
 
 
@@ -809,7 +840,9 @@ Public Class QuoteMediaRtdClient
         Dim containsUnsynchronizedSymbols As Boolean
 
         If Not (Me.RTDSymbols Is Nothing) Then
-            containsUnsynchronizedSymbols = Me.RTDSymbols.Any(Function(x) (x.Value.Status = SymbolStatus.Unavailable OrElse x.Value.Status = SymbolStatus.Offline))
+            SyncLock Me.RTDSymbols
+                containsUnsynchronizedSymbols = Me.RTDSymbols.Any(Function(x) (x.Value.Status = SymbolStatus.Unavailable OrElse x.Value.Status = SymbolStatus.Offline))
+            End SyncLock
         Else
             containsUnsynchronizedSymbols = False
         End If
