@@ -123,6 +123,84 @@ Public Class HostTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub IsAlphaNumRefusesSpacesAndSymbols()
+        Assert.True(CyraDor.AddinModule.CurrentInstance.IsAlphaNum("MSFT2"))
+        Assert.False(CyraDor.AddinModule.CurrentInstance.IsAlphaNum("MSFT US!"))
+    End Sub
+
+    ' The company-information handlers (no ribbon button joins them) write the function on the ticker as text.
+    <Fact>
+    Public Sub CompanyInformationHandlersWriteTheTickerAsText()
+        Dim addin = CyraDor.AddinModule.CurrentInstance
+        App.ActiveSheet.Range("F4").Select()
+        For Each name In {"Symbol", "FirmName", "Sector", "Marketplace", "Currency", "Exchange", "Industry", "SubIndustry"}
+            addin.GetType().GetMethod($"AdxRibbonButton{name}_OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(addin, {Nothing, Nothing, False})
+            Assert.Matches("^=qs\w+\(""MSFT:US""\)$", CStr(App.ActiveCell.Formula))
+            Assert.Equal(NoServer, App.ActiveCell.Value)
+        Next
+    End Sub
+
+    ' Quotes come into the cache through the ddfplus quote handler: five falls, then fifteen rises. The RealTimeTech topic
+    ' gives the RSI of the latest fifteen in time order, all rises; for a symbol with no quotes, the count found: 0.
+    <Fact>
+    Public Sub RealTimeTechGivesTheRsiOfTheLatestCachedQuotes()
+        Dim items = GetType(CyraDor.AddinModule).Assembly.GetType("CyraDor.genericitems")
+        Dim history = CType(GetType(CyraDor.AddinModule).Assembly.GetType("CyraDor.publicvars").GetField("SymbolQuoteDicHistory").GetValue(Nothing), IDictionary)
+        For i = 1 To 20
+            Dim quote As New ddfplus.Quote With {.Symbol = "RSITEST", .Timestamp = Date.Today.AddMinutes(i), .Sessions = {New ddfplus.Session With {.Last = If(i <= 5, 200 - i, 100 + i)}}}
+            items.GetMethod("NewQuoteHandlerxll").Invoke(Nothing, {Nothing, New ddfplus.Client.NewQuoteEventArgs With {.Quote = quote}})
+        Next
+        Try
+            Assert.Equal(100.0, Enter("F5", "=RTD(""CyraDor.quotestrtd"",,""RealTimeTech"",""RSITEST"",""RSI"",14)"))
+            Assert.Equal(0.0, Enter("F6", "=RTD(""CyraDor.quotestrtd"",,""RealTimeTech"",""NOQUOTES"",""RSI"",14)"))
+        Finally
+            App.RTD.RestartServers()
+            history.Remove("RSITEST")
+        End Try
+    End Sub
+
+    ' "B" and "M" values under a comma-decimal culture keep their size, as "%" values do; ".5" is a half.
+    <Fact>
+    Public Sub FormattedNumbersKeepTheirSize()
+        Dim format = GetType(CyraDor.AddinModule).Assembly.GetType("CyraDor.GeneralFunctions").GetMethod("FormatResult")
+        Dim numeric = GetType(CyraDor.XLLModule).GetNestedType("XLLContainer", Reflection.BindingFlags.NonPublic).GetMethod("GetNumericValue")
+        Dim culture = Thread.CurrentThread.CurrentCulture
+        Try
+            Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-US")
+            Assert.Equal(0.5, numeric.Invoke(Nothing, {".5"}))
+            Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+            Assert.Equal(1500000000.0, format.Invoke(Nothing, {"1.5B"}))
+            Assert.Equal(2500000.0, format.Invoke(Nothing, {"2.5M"}))
+            Assert.Equal(0.025, format.Invoke(Nothing, {"2.5%"}))
+        Finally
+            Thread.CurrentThread.CurrentCulture = culture
+        End Try
+    End Sub
+
+    ' The symbol lists read from the sheet: a table's headers, a selection with index symbols, the loaded list's file.
+    <Fact>
+    Public Sub SymbolListsFromTheSheetAndTheLoadedList()
+        Dim items = GetType(CyraDor.AddinModule).Assembly.GetType("CyraDor.genericitems")
+        Dim sheet = App.ActiveSheet
+        sheet.Range("G1").Value = "Date"
+        sheet.Range("H1").Value = "IBM-Close"
+        sheet.Range("I1").Value = "MSFT-Open"
+        Assert.Equal("+IBM+MSFT", items.GetMethod("SymbolsInTableRange").Invoke(Nothing, {"G1:I2"}))
+        sheet.Range("G2").Value = "^GSPC"
+        sheet.Range("G3").Value = "msft"
+        sheet.Range("G4").Value = "^DJI"
+        sheet.Range("G2:G4").Select()
+        Assert.Equal("SPX:IND+MSFT+INDU:IND", items.GetMethod("CleanListOfStocksIndex").Invoke(Nothing, Nothing))
+        Dim list = CyraDor.AddinModule.GetTempFolder() & "\stk_lst.txt"
+        File.WriteAllText(list, "AAPL+MSFT+IBM")
+        Try
+            Assert.Equal(3, items.GetMethod("stocklistinloadedsymbols").Invoke(Nothing, Nothing))
+        Finally
+            File.Delete(list)
+        End Try
+    End Sub
+
 End Class
 
 ''' <summary>

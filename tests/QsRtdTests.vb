@@ -89,6 +89,48 @@ Public Class QsRtdTests
         Assert.Equal(NoServer, Enter("Q8", "=qsBeta(""IBM:US"")"))
     End Sub
 
+    ' The add-in's latest option symbol (no ribbon button joins it) is the worksheet example's: this week's Friday
+    ' and the last price rounded to 5.
+    <Fact>
+    Public Sub TheLatestOptionSymbolIsTheWorksheetExamples()
+        Start()
+        Dim example = Enter("Q9", "=qsOptionSymbol(""MSFT:US"",TODAY()+(6-WEEKDAY(TODAY())),""c"",MROUND(qsLastPrice(""MSFT:US""),5))")
+        Dim addin = CyraDor.AddinModule.CurrentInstance
+        Assert.Equal(example, addin.GetType().GetMethod("getlatestoptionsymbol", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(addin, Nothing))
+    End Sub
+
+    ' The QS server does not answer, the settings page is set up and a user is stored: a function with a fallback key
+    ' shows the data seller's answer (this seller has no password, so it asks to be configured). The usage report
+    ' went out with an earlier fallback.
+    <Fact>
+    Public Sub WithoutAnAnswerAFunctionWithAFallbackKeyShowsTheSellersAnswer()
+        Dim app = Host.App
+        Start(PelterenProgram.FreePort())
+        Dim quoteMedia = GetType(CyraDor.AddinModule).Assembly.GetType("CyraDor.publicvars").GetField("QuoteMedia")
+        Dim reported = GetType(CyraDor.XLLBrokersAdditionalModule).GetField("checkDesktopAppWork", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static)
+        Dim file = Path.Combine(_data, "options.json")
+        System.IO.File.WriteAllText(file, $"{{""QuoteMediaHost"": ""{_server.Url}quotemedia/"", ""StaticAppSettingsUrl"": ""{_server.Url}pelteren/staticappsettings/"",
+            ""QuoteMediaWebMasterId"": ""1001"", ""PelteRenUsername"": ""me@example.com"", ""QuoteMediaUser"": ""trader""}}")
+        Dim sellerOptions As New Pelteren.Common.FileApplicationOptions()
+        sellerOptions.Load(file)
+        Dim seller As New CyraDor.DSQuoteMedia(sellerOptions, CancellationToken.None)
+        Dim options As New CyraDor.ApplicationOptions()
+        Dim user = options.QuoteMediaUser, previous = quoteMedia.GetValue(Nothing), setUp = CyraDor.AddinModule.CheckSettingPage
+        Try
+            CyraDor.AddinModule.CheckSettingPage = True
+            options.QuoteMediaUser = "trader"
+            quoteMedia.SetValue(Nothing, seller)
+            reported.SetValue(Nothing, False)
+            Assert.Equal(seller.RequestStreamValue("Last", "MSFT:US"), Enter("Q10", "=qsLastPrice(""MSFT:US"")"))
+        Finally
+            CyraDor.AddinModule.CheckSettingPage = setUp
+            options.QuoteMediaUser = user
+            quoteMedia.SetValue(Nothing, previous)
+            reported.SetValue(Nothing, True)
+            seller.StopStreaming()
+        End Try
+    End Sub
+
     ' Starts the program on the given port (by default the one this process asks).
     Private Sub Start(Optional listenPort As String = Nothing)
         _server.Start(If(listenPort, Port))

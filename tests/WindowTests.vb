@@ -120,6 +120,37 @@ Public Class WindowTests
         Assert.True(login.IsDisposed)
     End Sub
 
+    ' The settings window signs in with the password as typed, a space in it too, and saves it so.
+    <Fact>
+    Public Sub SettingsSaveAPasswordWithASpaceAsTyped()
+        Using server As New PelterenProgram
+            server.Start(PelterenProgram.FreePort())
+            Dim users = Path.Combine(server.Data, "quotemedia", "users.csv")
+            File.WriteAllLines(users, File.ReadAllLines(users).Concat({"spaced,pass word 3"}))
+            Dim optionsFile = Path.Combine(_folder, "settings.json")
+            File.WriteAllText(optionsFile, $"{{""QuoteMediaHost"": ""{server.Url}quotemedia/"", ""StaticAppSettingsUrl"": ""{server.Url}pelteren/staticappsettings/"",
+                ""QuoteMediaWebMasterId"": ""1001"", ""PelteRenUsername"": ""me@example.com""}}")
+            Dim options As New FileApplicationOptions()
+            options.Load(optionsFile)
+            Dim quoteMedia = GetType(CyraDor.XLLModule).Assembly.GetType("CyraDor.publicvars").GetField("QuoteMedia")
+            Dim previous = quoteMedia.GetValue(Nothing)
+            Dim seller As New CyraDor.DSQuoteMedia(options, CancellationToken.None)
+            quoteMedia.SetValue(Nothing, seller)
+            Dim window As New CyraDor.XtraSetting(options, New Global.Pelteren.Common.Pelteren.Common.CloudStorage.QuoteMediaPasswordStorage(options))
+            window.Show()
+            Try
+                window.Controls.Find("qm_username", True)(0).Text = "spaced"
+                window.Controls.Find("qm_password", True)(0).Text = "pass word 3"
+                Assert.Equal("Saved", MessageOf(AddressOf CType(window.Controls.Find("Button_QM_Save", True)(0), Button).PerformClick))
+                Assert.Contains("""QuoteMediaPassword"": ""pass word 3""", File.ReadAllText(optionsFile))
+            Finally
+                window.Close()
+                seller.StopStreaming()
+                quoteMedia.SetValue(Nothing, previous)
+            End Try
+        End Using
+    End Sub
+
     <Fact>
     Public Sub NorriRiaCacheOpensTheCacheWindowOnce()
         Dim container = GetType(CyraDor.XLLModule).GetNestedType("XLLContainer", BindingFlags.NonPublic)

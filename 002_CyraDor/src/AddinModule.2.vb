@@ -130,7 +130,7 @@ Partial Public Class AddinModule
         If Regex.IsMatch(strInputText, "^[a-zA-Z0-9]+$") Then
             bool = True
         Else
-            bool = True
+            bool = False
         End If
         Return bool
     End Function
@@ -357,7 +357,8 @@ Partial Public Class AddinModule
             Dim httpRequest2 As WebRequest = WebRequest.Create(url2)
             ' The timeout is 1200 ms. Any failure here is swallowed so startup continues.
             httpRequest2.Timeout = 1200
-            Dim httpResponse2 As WebResponse = httpRequest2.GetResponse()
+            Using httpResponse2 As WebResponse = httpRequest2.GetResponse()
+            End Using
         Catch ex As Exception
 
         End Try

@@ -416,7 +416,7 @@ Partial Public Class AddinModule
         Else
             currentValue = [ActiveCell].Value(Missing.Value)
         End If
-        [ActiveCell].FormulaR1C1 = "=" & "qsSymbol" & "(" & "MSFT" & ")"
+        [ActiveCell].FormulaR1C1 = "=" & "qsSymbol" & "(""" & "MSFT:US" & """)"
         Dim dno As Object = [ActiveCell].FunctionWizard()
         If Not dno Then
             retainLastValue(currentFormula, currentValue, [ActiveCell])
@@ -436,7 +436,7 @@ Partial Public Class AddinModule
         Else
             currentValue = [ActiveCell].Value(Missing.Value)
         End If
-        [ActiveCell].FormulaR1C1 = "=" & "qsName" & "(" & "MSFT" & ")"
+        [ActiveCell].FormulaR1C1 = "=" & "qsName" & "(""" & "MSFT:US" & """)"
         Dim dno As Object = [ActiveCell].FunctionWizard()
         If Not dno Then
             retainLastValue(currentFormula, currentValue, [ActiveCell])
@@ -456,7 +456,7 @@ Partial Public Class AddinModule
         Else
             currentValue = [ActiveCell].Value(Missing.Value)
         End If
-        [ActiveCell].FormulaR1C1 = "=" & "qsSector" & "(" & "MSFT" & ")"
+        [ActiveCell].FormulaR1C1 = "=" & "qsSector" & "(""" & "MSFT:US" & """)"
         Dim dno As Object = [ActiveCell].FunctionWizard()
         If Not dno Then
             retainLastValue(currentFormula, currentValue, [ActiveCell])
@@ -476,7 +476,7 @@ Partial Public Class AddinModule
         Else
             currentValue = [ActiveCell].Value(Missing.Value)
         End If
-        [ActiveCell].FormulaR1C1 = "=" & "qsMarketplace" & "(" & "MSFT" & ")"
+        [ActiveCell].FormulaR1C1 = "=" & "qsMarketplace" & "(""" & "MSFT:US" & """)"
         Dim dno As Object = [ActiveCell].FunctionWizard()
         If Not dno Then
             retainLastValue(currentFormula, currentValue, [ActiveCell])
@@ -496,7 +496,7 @@ Partial Public Class AddinModule
         Else
             currentValue = [ActiveCell].Value(Missing.Value)
         End If
-        [ActiveCell].FormulaR1C1 = "=" & "qsCurrency" & "(" & "MSFT" & ")"
+        [ActiveCell].FormulaR1C1 = "=" & "qsCurrency" & "(""" & "MSFT:US" & """)"
         Dim dno As Object = [ActiveCell].FunctionWizard()
         If Not dno Then
             retainLastValue(currentFormula, currentValue, [ActiveCell])
@@ -516,7 +516,7 @@ Partial Public Class AddinModule
         Else
             currentValue = [ActiveCell].Value(Missing.Value)
         End If
-        [ActiveCell].FormulaR1C1 = "=" & "qsExchange" & "(" & "MSFT" & ")"
+        [ActiveCell].FormulaR1C1 = "=" & "qsExchange" & "(""" & "MSFT:US" & """)"
         Dim dno As Object = [ActiveCell].FunctionWizard()
         If Not dno Then
             retainLastValue(currentFormula, currentValue, [ActiveCell])
@@ -536,7 +536,7 @@ Partial Public Class AddinModule
         Else
             currentValue = [ActiveCell].Value(Missing.Value)
         End If
-        [ActiveCell].FormulaR1C1 = "=" & "qsIndustry" & "(" & "MSFT" & ")"
+        [ActiveCell].FormulaR1C1 = "=" & "qsIndustry" & "(""" & "MSFT:US" & """)"
         Dim dno As Object = [ActiveCell].FunctionWizard()
         If Not dno Then
             retainLastValue(currentFormula, currentValue, [ActiveCell])
@@ -556,7 +556,7 @@ Partial Public Class AddinModule
         Else
             currentValue = [ActiveCell].Value(Missing.Value)
         End If
-        [ActiveCell].FormulaR1C1 = "=" & "qsSubIndustry" & "(" & "MSFT" & ")"
+        [ActiveCell].FormulaR1C1 = "=" & "qsSubIndustry" & "(""" & "MSFT:US" & """)"
         Dim dno As Object = [ActiveCell].FunctionWizard()
         If Not dno Then
             retainLastValue(currentFormula, currentValue, [ActiveCell])

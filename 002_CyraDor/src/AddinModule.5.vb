@@ -441,10 +441,12 @@ Partial Public Class AddinModule
         Dim spotprice As Double
         Try
             Dim objDate As Date
-            ' DayOfWeek counts Sunday as 0, so 6 - DayOfWeek lands on the Saturday of the current
-            ' week. That is one day later than the date getDate returns, e.g. a Wednesday (3) adds
-            ' 3 days.
-            objDate = Today.AddDays(6 - Today.DayOfWeek)
+            ' DayOfWeek counts Sunday as 0, so 5 - DayOfWeek lands on the Friday of the current
+            ' week, the date getDate returns, e.g. a Wednesday (3) adds 2 days.
+            objDate = Today.AddDays(5 - Today.DayOfWeek)
+            ' The strike is the last price rounded to a multiple of 5, as MROUND(qsLastPrice(...),5)
+            ' does in the worksheet example; a price that is not a number throws and gives "NA".
+            spotprice = Math.Round(CDbl(XLLBrokersAdditionalModule.XLLContainer.qsLastPrice("MSFT:US")) / 5, MidpointRounding.AwayFromZero) * 5
             If IsNumeric(spotprice) Then
                 latestoptionsymbol = XLLBrokersAdditionalModule.XLLContainer.qsOptionSymbol("MSFT", objDate, "c", spotprice)
             End If
@@ -466,6 +468,7 @@ Partial Public Class AddinModule
                 newXtraForm.Show()
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message)
         End Try
     End Sub
 #End Region

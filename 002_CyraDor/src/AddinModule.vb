@@ -119,7 +119,7 @@ Partial Public Class AddinModule
     ''' Declare without an Alias binds to the user32 export of the same name. The function returns
     ''' zero when the handle has no control identifier.
     ''' </summary>
-    Private Declare Function GetDlgCtrlID Lib "user32" (ByVal hwnd As Long) As Long
+    Private Declare Function GetDlgCtrlID Lib "user32" (ByVal hwnd As IntPtr) As Integer
 
 
 End Class

@@ -70,11 +70,11 @@ Module GeneralFunctions
 
 		If Right$(myresult.Trim(), 1) = "B" Then
 			Dim txt As String = Mid$(myresult.trim(), 1, Len(myresult.trim()) - 1)
-			Return CDbl(txt) * 1000000000.0
+			Return If(CultureInfo.CurrentCulture.TwoLetterISOLanguageName <> "en", GetDouble(txt), CDbl(txt)) * 1000000000.0
 
 		ElseIf Right$(myresult.Trim(), 1) = "M" Then
 			Dim txt As String = Mid$(myresult.trim(), 1, Len(myresult.trim()) - 1)
-			Return CDbl(txt) * 1000000.0
+			Return If(CultureInfo.CurrentCulture.TwoLetterISOLanguageName <> "en", GetDouble(txt), CDbl(txt)) * 1000000.0
 
 		ElseIf Right$(myresult.Trim(), 1) = "%" Then
 			If (CultureInfo.CurrentCulture.TwoLetterISOLanguageName <> "en") Then

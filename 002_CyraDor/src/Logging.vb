@@ -43,7 +43,7 @@ Module Logging
                     ' renamed file and the next call starts a new AddinLog.txt.
                     Dim fi As FileInfo = New FileInfo(fullpath)
                     If fi.Length > MaxFileSize Then
-                        File.Move(fullpath, Path.Combine(XLLModule.XLLContainer.GetTempFolder(), "AddinLog_" & Date.Now.ToString("yyyyMMddhhmmss") & ".txt"))
+                        File.Move(fullpath, Path.Combine(XLLModule.XLLContainer.GetTempFolder(), "AddinLog_" & Date.Now.ToString("yyyyMMddHHmmss") & ".txt"))
                     End If
                 End If
             Catch ex As Exception

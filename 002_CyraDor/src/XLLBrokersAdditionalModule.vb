@@ -153,7 +153,7 @@ Public Class XLLBrokersAdditionalModule
                                             ' The argument order is key, then symbol, the reverse
                                             ' of the RTD topics.
                                             str = PublicVars.QuoteMedia.RequestStreamValue(arg3, CStr(arg1))
-                                            XLLModule.XLLContainer.AddOrUpdateStreamData(CStr(arg1), arg2, CType(str, String))
+                                            XLLModule.XLLContainer.AddOrUpdateStreamData(arg1.ToString.ToLower(), arg2, CType(str, String))
 
                                             If checkDesktopAppWork Then
 
@@ -194,8 +194,9 @@ Public Class XLLBrokersAdditionalModule
                                     Else
                                         Return "Cannot connect to the QS RTD server."
                                     End If
+                                Else
+                                    str = "Cannot connect to the QS RTD server."
                                 End If
-                                str = "Cannot connect to the QS RTD server."
                             Finally
                                 ' Releases the WorksheetFunction wrapper on every path, including
                                 ' when RTD throws. The returned str holds only a value, not a COM

@@ -155,7 +155,7 @@ Partial Public Class XLLModule
                 ' The first part of cellNotation is the row and the second is the column, matching
                 ' the argument order of Cells(row, column).
                 Dim TopLeft_Column As Integer = CInt(cellNotation.Split("-"c)(0))
-                Dim TopLeft_Row As Integer = CInt(cellNotation.Split("-"c)(1))
+                Dim TopLeft_Row As Integer = CInt(cellNotation.Split("-"c)(1).Split(":"c)(0))
                 ' SheetNm gives text such as "[Book1.xlsx]Sheet1", which splits into the workbook
                 ' "Book1.xlsx" and the sheet "Sheet1".
                 Dim sheetname As String = t.Split("]"c)(0).Replace("[", "")
@@ -253,7 +253,7 @@ Partial Public Class XLLModule
                 rgx = New Regex("[^.0-9]")
 
                 If Left(rgx.Replace(value, ""), 1) = "." Then
-                    res = Right(rgx.Replace(value, ""), Len(rgx.Replace(value, "")) - 1)
+                    res = "0" & rgx.Replace(value, "")
                 Else
                     res = rgx.Replace(value, "")
                 End If

@@ -57,10 +57,10 @@ Public Class XtraSetting
 
     Private Sub Button_QM_Save_Click(sender As Object, e As EventArgs) Handles Button_QM_Save.Click
 
-        ' Every space is removed, including inner ones, so the stored and validated credentials
-        ' can differ from what was typed.
+        ' Every space is removed from the user name, including inner ones; the password is kept
+        ' as typed, so the stored and validated password is the one the Test button checks.
         Dim user = qm_username.Text.Replace(" ", "")
-        Dim pass = qm_password.Text.Replace(" ", "")
+        Dim pass = qm_password.Text
 
         ' Settings are saved before validation, so credentials that fail to sign in remain stored.
         _applicationOptions.QuoteMediaUser = user

@@ -45,7 +45,8 @@ Module genericitems
     ''' to compare against.
     ''' </summary>
     Public Sub DoFormatTicksQS(ByVal callerAddress As Object, ByVal newValue As Object, symbolType As String)
-
+        ' Outside a cell (Evaluate, a call from code) there is no calling cell to colour.
+        If callerAddress Is Nothing Then Exit Sub
 
         If (symbolType = "Quotes" Or symbolType = "Options" = True And symbolType <> "NA") Then
             Dim oldValue
@@ -90,7 +91,7 @@ Module genericitems
     End Function
     Public Function stocklistinloadedsymbols() As Integer
 
-        Dim buffer As Integer = ""
+        Dim buffer As String = ""
         Dim FILE_NAME As String = AddinModule.GetTempFolder() & "\stk_lst" & My.Settings.LoadedSymbolsList & ".txt"
 
         Dim objReader As New System.IO.StreamReader(FILE_NAME)
@@ -101,7 +102,7 @@ Module genericitems
 
         objReader.Close()
         objReader.Dispose()
-        stocklistinloadedsymbols = buffer
+        stocklistinloadedsymbols = NumberOfUniqueSymbols(buffer)
 
     End Function
 
@@ -131,13 +132,14 @@ Module genericitems
             xl.ActiveSheet.Paste
             xl.ActiveWorkbook.SaveAs((tempFolder & fileName), FileFormat:=Excel.XlFileFormat.xlCSV, CreateBackup:=False)
             ' Alerts are off only around Close, so Excel's save prompt for the CSV copy does not
-            ' block. Any failure is swallowed and the caller gets no signal.
+            ' block. A failure turns the alerts back on and reaches the caller.
             xl.DisplayAlerts = False
             xl.ActiveWorkbook.Close()
             xl.DisplayAlerts = True
 
         Catch ex As System.Exception
-
+            xl.DisplayAlerts = True
+            Throw
         End Try
 
     End Sub
@@ -150,7 +152,7 @@ Module genericitems
         ' Header "Date" is skipped, and each other header adds its text before the first "-". For
         ' example, Date, IBM-Close, MSFT-Open gives "+IBM+MSFT", with a leading "+" and any
         ' duplicates kept.
-        For Each c In xl.range(myRange).Rows(1)
+        For Each c In xl.range(myRange).Rows(1).Cells
             If c.Value <> "Date" Then
                 Try
                     symbolList = symbolList & "+" & Regex.Split(c.value, "-")(0)
@@ -319,9 +321,9 @@ Module genericitems
 
         If Not txt = "" Then txt = Mid(txt, 2, Len(txt))
         ' indexes
-        txt = Regex.Replace(txt, "^GSPC", "SPX:IND")
-        txt = Regex.Replace(txt, "^IXIC", "CCMP:IND")
-        txt = Regex.Replace(txt, "^DJI", "INDU:IND")
+        txt = Regex.Replace(txt, "\^GSPC", "SPX:IND")
+        txt = Regex.Replace(txt, "\^IXIC", "CCMP:IND")
+        txt = Regex.Replace(txt, "\^DJI", "INDU:IND")
         Return txt
 
     End Function
@@ -389,8 +391,10 @@ Module genericitems
             Return "Time Period is not in correct format."
         End Try
         ' RSI needs TimePeriod + 1 prices for one value. If fewer are cached, the count found is
-        ' returned instead.
-        Dim lol As Array = publicvars.SymbolQuoteDicHistory(Symbol).Take(TimePeriod + 1).Reverse.ToArray
+        ' returned instead, 0 for a symbol with no quotes.
+        If Not publicvars.SymbolQuoteDicHistory.ContainsKey(Symbol) Then Return 0
+        ' The cache has no order of its own: the latest quotes by timestamp, newest first.
+        Dim lol As Array = publicvars.SymbolQuoteDicHistory(Symbol).OrderByDescending(Function(item) CType(item.Value, ddfplus.Quote).Timestamp).Take(TimePeriod + 1).ToArray
         If lol.Length < (TimePeriod + 1) Then
             Return lol.Length
         End If

@@ -144,7 +144,7 @@ Public Class quotestrtd
     ''' CyraDor Indicator function
     ''' </summary>
     ''' <returns></returns>
-    Private Function AdxrtdTopic2_RefreshData(sender As Object) As Object
+    Private Function AdxrtdTopic2_RefreshData(sender As Object) As Object Handles AdxrtdTopic2.RefreshData
         Dim adxTopic As ADXRTDTopic = TryCast(sender, ADXRTDTopic)
 
         ' Gather Input Parameters

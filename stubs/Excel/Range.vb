@@ -7,8 +7,10 @@ Namespace Microsoft.Office.Interop.Excel
         Friend ReadOnly Sheet As Worksheet
         Friend ReadOnly Row1, Col1, Row2, Col2 As Integer
         Friend ReadOnly FormulasOnly As Boolean
+        ' Rows(...) gives a range whose For Each goes through its rows, as in Excel; its Cells go through the cells.
+        Friend ReadOnly ByRows As Boolean
 
-        Friend Sub New(sheet As Worksheet, row1 As Integer, col1 As Integer, row2 As Integer, col2 As Integer, Optional formulasOnly As Boolean = False)
+        Friend Sub New(sheet As Worksheet, row1 As Integer, col1 As Integer, row2 As Integer, col2 As Integer, Optional formulasOnly As Boolean = False, Optional byRows As Boolean = False)
             If row1 < 1 OrElse col1 < 1 OrElse row2 > Calc.MaxRows OrElse col2 > Calc.MaxColumns Then Throw New COMException("Exception from HRESULT: 0x800A03EC", &H800A03EC)
             Me.Sheet = sheet
             Me.Row1 = row1
@@ -16,6 +18,7 @@ Namespace Microsoft.Office.Interop.Excel
             Me.Row2 = row2
             Me.Col2 = col2
             Me.FormulasOnly = formulasOnly
+            Me.ByRows = byRows
         End Sub
 
         Private ReadOnly Property IsSingle As Boolean
@@ -41,6 +44,7 @@ Namespace Microsoft.Office.Interop.Excel
         End Function
 
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+            If ByRows Then Return Enumerable.Range(Row1, Row2 - Row1 + 1).Select(Function(r) New Range(Sheet, r, Col1, r, Col2)).ToList().GetEnumerator()
             Return EachCell().Select(Function(c) New Range(Sheet, c.Row, c.Col, c.Row, c.Col)).ToList().GetEnumerator()
         End Function
 
@@ -172,7 +176,7 @@ Namespace Microsoft.Office.Interop.Excel
         ' Cells(row, column) relative to the top-left cell; Cells(n) counts along the rows; Cells() is the range.
         Public ReadOnly Property Cells(Optional RowIndex As Object = Nothing, Optional ColumnIndex As Object = Nothing) As Range
             Get
-                If Calc.IsMissing(RowIndex) AndAlso Calc.IsMissing(ColumnIndex) Then Return Me
+                If Calc.IsMissing(RowIndex) AndAlso Calc.IsMissing(ColumnIndex) Then Return If(ByRows, New Range(Sheet, Row1, Col1, Row2, Col2, FormulasOnly), Me)
                 Dim r As Integer, c As Integer
                 If Calc.IsMissing(ColumnIndex) Then
                     Dim width = Col2 - Col1 + 1
@@ -188,9 +192,9 @@ Namespace Microsoft.Office.Interop.Excel
 
         Public ReadOnly Property Rows(Optional RowIndex As Object = Nothing) As Range
             Get
-                If Calc.IsMissing(RowIndex) Then Return Me
+                If Calc.IsMissing(RowIndex) Then Return New Range(Sheet, Row1, Col1, Row2, Col2, FormulasOnly, True)
                 Dim r = Row1 + CInt(RowIndex) - 1
-                Return New Range(Sheet, r, Col1, r, Col2)
+                Return New Range(Sheet, r, Col1, r, Col2, False, True)
             End Get
         End Property
 
