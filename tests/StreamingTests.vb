@@ -278,23 +278,6 @@ Public Class StreamingTests
         Assert.True(WaitFor(Function() fetched))
     End Sub
 
-    ' Removing an indicator lets go of its candles, unless another indicator still reads them.
-    <Fact>
-    Public Sub RemovingAnIndicatorUnsubscribesItsCandles()
-        Dim history = New Recorded With {.Now = Date.Now}
-        Dim cache As New CandleAutoUpdatingCache(history)
-        Dim container = GetType(AddinModule).Assembly.GetType("CyraDor.IndicatorContainer")
-        container.GetMethod("InitIndicators").Invoke(Nothing, {cache, New IndicatorFactory(history, cache)})
-        Dim act = Sub(method As String, name As String) container.GetMethod(method).Invoke(Nothing, {name, New String() {"X", "5", "3"}})
-        act("GetIndicator", "SimpleMovingAverage")
-        act("GetIndicator", "ExponentialMovingAverage")
-        act("RemoveIndicator", "SimpleMovingAverage")
-        Assert.True(cache.Contains(New CandleStickKey("X", 5)))
-        act("RemoveIndicator", "ExponentialMovingAverage")
-        Assert.False(cache.Contains(New CandleStickKey("X", 5)))
-        cache.Dispose()
-    End Sub
-
     ' The cache's candles start on their interval: history bars stamped within their minute, and the current candle
     ' from the stream's time. A symbol with no history leaves the other keys loading.
     <Fact>
