@@ -46,7 +46,7 @@ Public Class BenzingaNewsProvider
     Private _apiKey As String
     Private _encryptedUserName As String
 
-    Private _pelteRenEncryptedUsername
+    Private _pelteRenEncryptedUsername As String
     Private _pelteRenHost As String
 
     Public Sub New(userName As String, password As String, pelteRenHost As String, pelteRenEncryptedUsername As String)
@@ -66,20 +66,16 @@ Public Class BenzingaNewsProvider
             Dim json = reader.ReadToEnd()
             IncrementGetNewsCounter()
             Dim news = JsonConvert.DeserializeObject(Of ICollection(Of BenzingaNewsModel))(json)
-            Dim model = news.Select(Function(x)
-                                        Dim item = New NewsModel With {
-                                            .Id = x.Id,
-                                            .Author = x.Author,
-                                            .CreationTime = x.Created,
-                                            .Teaser = x.Teaser,
-                                            .Title = x.Title,
-                                            .Url = x.Url,
-                                            .Body = x.Body,
-                                            .ImageUrl = x.Images?.FirstOrDefault()?.Url
-                                        }
-                                        Return item
-                                    End Function).ToArray()
-            Return model
+            Return news.Select(Function(x) New NewsModel With {
+                .Id = x.Id,
+                .Author = x.Author,
+                .CreationTime = x.Created,
+                .Teaser = x.Teaser,
+                .Title = x.Title,
+                .Url = x.Url,
+                .Body = x.Body,
+                .ImageUrl = x.Images?.FirstOrDefault()?.Url
+            }).ToArray()
         End Using
     End Function
 
@@ -93,7 +89,7 @@ Public Class BenzingaNewsProvider
             Dim json = reader.ReadToEnd()
             IncrementGetNewsCounter()
             Dim x = JsonConvert.DeserializeObject(Of BenzingaNewsModel)(json)
-            Dim item = New NewsModel With {
+            Return New NewsModel With {
                 .Id = x.Id,
                 .Author = x.Author,
                 .CreationTime = x.Created,
@@ -103,8 +99,6 @@ Public Class BenzingaNewsProvider
                 .Body = x.Body,
                 .ImageUrl = x.Images?.FirstOrDefault()?.Url
                                             }
-
-            Return item
         End Using
     End Function
 
@@ -113,7 +107,7 @@ Public Class BenzingaNewsProvider
             If _apiKey.Equals("NA", StringComparison.InvariantCultureIgnoreCase) Then
                 Return False
             End If
-            Dim news = GetNews(Nothing, 0, 1)
+            GetNews(Nothing, 0, 1)
             Return True
         Catch ex As Exception
             Return False
@@ -138,18 +132,16 @@ Public Class BenzingaNewsProvider
         Try
 
             Dim response = WebRequestHelper.GetShortString($"{_pelteRenHost}benzinga_returnkey/{encryptedUserName}/{Uri.EscapeDataString(password)}?u={_pelteRenEncryptedUsername}")
-            Dim stringsize As Integer = response.Length
-            Dim splitlen As Integer = stringsize \ 4
-            Dim substringarray As String() = Enumerable.Range(0, 4).Select(Function(i) CType(response.Substring(i * splitlen, splitlen), String)).ToArray()
-            Dim reversedapikey = String.Join("", substringarray.Reverse())
-            Return reversedapikey
+            Dim splitlen As Integer = response.Length \ 4
+            Dim substringarray As String() = Enumerable.Range(0, 4).Select(Function(i) response.Substring(i * splitlen, splitlen)).ToArray()
+            Return String.Join("", substringarray.Reverse())
         Catch ex As Exception
             Return "NA"
         End Try
     End Function
     Private Sub IncrementGetNewsCounter()
         Try
-            Dim response = WebRequestHelper.GetShortString($"{_pelteRenHost}benzinga_increment_counter/{_encryptedUserName}?u={_pelteRenEncryptedUsername}")
+            WebRequestHelper.GetShortString($"{_pelteRenHost}benzinga_increment_counter/{_encryptedUserName}?u={_pelteRenEncryptedUsername}")
         Catch ex As Exception
 
         End Try

@@ -32,7 +32,7 @@ Public Class CsvSerializer
                 ' Replacing empty field with string.Empty, 
                 ' Reason: Empty field causes error on Filter expression in DataView
                 For i As Integer = 0 To aFields.GetUpperBound(0)
-                    Dim cleanuppedOutput = aFields(i).ToString().Replace("""", """").Replace("�", "_").Replace(vbLf, Environment.NewLine)
+                    Dim cleanuppedOutput = aFields(i).Replace("""", """").Replace("�", "_").Replace(vbLf, Environment.NewLine)
                     aNewRow(i) = If(aFields(i) Is Nothing, String.Empty, cleanuppedOutput)
                 Next
                 oDT.Rows.Add(aNewRow)

@@ -17,8 +17,7 @@ Public Class NewsCacheDecorator
         Dim json As String = _applicationCache.GetCacheValue(cacheKey)
 
         If Not String.IsNullOrEmpty(json) Then
-            Dim news = JsonConvert.DeserializeObject(Of NewsModel())(json)
-            Return news
+            Return JsonConvert.DeserializeObject(Of NewsModel())(json)
         End If
 
 
@@ -49,8 +48,7 @@ Public Class NewsCacheDecorator
         Dim json As String = _applicationCache.GetCacheValue(cacheKey)
 
         If Not String.IsNullOrEmpty(json) Then
-            Dim news = JsonConvert.DeserializeObject(Of NewsModel)(json)
-            Return news
+            Return JsonConvert.DeserializeObject(Of NewsModel)(json)
         End If
 
 

@@ -9,7 +9,6 @@ Public Class NewsFactory
 
     Public Function CreateBenzingaNewsProvider() As INewsProvider
         Dim baseProvider = New BenzingaNewsProvider(_applicationOptions.BenzingaUserName, _applicationOptions.BenzingaPassword, _applicationOptions.PelterenHost, _applicationOptions.PelterenEncryptedUsername)
-        Dim cacheProvider = New NewsCacheDecorator(baseProvider, _applicationCache)
-        Return cacheProvider
+        Return New NewsCacheDecorator(baseProvider, _applicationCache)
     End Function
 End Class

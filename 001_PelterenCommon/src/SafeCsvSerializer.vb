@@ -31,7 +31,7 @@ Public Class SafeCsvSerializer
 
                     ' Replacing empty field with string.Empty, 
                     For i As Integer = 0 To aFields.GetUpperBound(0)
-                        Dim cleanuppedOutput = aFields(i).ToString().Replace("""", """").Replace("'", """").Replace("#", ",").Replace("�", "_").Replace(vbLf, Environment.NewLine)
+                        Dim cleanuppedOutput = aFields(i).Replace("""", """").Replace("'", """").Replace("#", ",").Replace("�", "_").Replace(vbLf, Environment.NewLine)
                         aNewRow(i) = If(aFields(i) Is Nothing, String.Empty, cleanuppedOutput)
                     Next
                     oDT.Rows.Add(aNewRow)
