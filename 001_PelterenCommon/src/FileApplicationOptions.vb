@@ -200,15 +200,15 @@ Public Class FileApplicationOptions
 
     End Property
 
-    Dim _mainurlforapisetting As String
+    Dim _pelterenHost As String
     Public ReadOnly Property PelterenHost As String Implements IApplicationOptions.PelterenHost
         Get
-            If Not String.IsNullOrEmpty(_mainurlforapisetting) Then
+            If Not String.IsNullOrEmpty(_pelterenHost) Then
                 'only call api if required or once in a session
-                Return _mainurlforapisetting
+                Return _pelterenHost
             Else
                 GetAndStoreApiUrlAndDbConnection()
-                Return _mainurlforapisetting
+                Return _pelterenHost
             End If
 
         End Get
@@ -302,16 +302,16 @@ Public Class FileApplicationOptions
     Private Sub GetAndStoreApiUrlAndDbConnection()
         Try
             Dim staticAppSettings = WebRequestHelper.GetShortString(If(_options.StaticAppSettingsUrl, "https://settings.example/api/v2.1/staticappsettings/") + "?t=" + Date.Now.ToLocalTime)
-            _mainurlforapisetting = staticAppSettings.Split("+")(1)
+            _pelterenHost = staticAppSettings.Split("+")(1)
             _databaseConnectionString = staticAppSettings.Split("+")(0)
 
         Catch msgEx As Exception
             Try
                 Dim TempDataFilePath = "https://files.example/tempdatafiles/new+folder/donotdelete.txt?t=" + Date.Now.ToLocalTime
                 Using webClient As New System.Net.WebClient, reader As New StreamReader(webClient.OpenRead(TempDataFilePath))
-                    _mainurlforapisetting = reader.ReadToEnd
+                    _pelterenHost = reader.ReadToEnd
                 End Using
-                _databaseConnectionString = WebRequestHelper.GetShortString(_mainurlforapisetting + "urlstringfordatabase")
+                _databaseConnectionString = WebRequestHelper.GetShortString(_pelterenHost + "urlstringfordatabase")
             Catch msgEx2 As Exception
             End Try
         End Try

@@ -69,12 +69,12 @@ Public Class NewsCacheDecorator
         Return $"{_originalProvider.GetType().Name}/{id}"
     End Function
 
-    Private Function GetCacheKey(Optional symbols As String() = Nothing, Optional page As Integer = 0, Optional pageSize As Integer = 15, Optional startDate As Date? = Nothing, Optional ensDate As Date? = Nothing) As String
+    Private Function GetCacheKey(Optional symbols As String() = Nothing, Optional page As Integer = 0, Optional pageSize As Integer = 15, Optional startDate As Date? = Nothing, Optional endDate As Date? = Nothing) As String
         Dim symbolKey As String = String.Empty
         If symbols IsNot Nothing AndAlso symbols.Any() Then
             symbolKey = String.Join(",", symbols)
         End If
 
-        Return $"{_originalProvider.GetType().Name}/{symbolKey}/{page}/{pageSize}/{startDate}/{ensDate}"
+        Return $"{_originalProvider.GetType().Name}/{symbolKey}/{page}/{pageSize}/{startDate}/{endDate}"
     End Function
 End Class
