@@ -16,7 +16,7 @@ Public Class HostTests
     Public Sub StartupLogsTheExcelVersion()
         ' The log rolls over into AddinLog_{time}.txt files; the line is one written since this process started.
         Dim started = Process.GetCurrentProcess().StartTime.AddSeconds(-1)
-        Dim logs = Directory.GetFiles(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "SelmeRen"), "AddinLog*.txt")
+        Dim logs = Directory.GetFiles(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "QuoteMedia"), "AddinLog*.txt")
         Assert.Contains(logs.SelectMany(AddressOf File.ReadAllLines), Function(line) Text.RegularExpressions.Regex.IsMatch(line, " - (v[^:]*: )?16$") AndAlso Date.Parse(line.Split({" - "}, StringSplitOptions.None)(0)) >= started)
     End Sub
 

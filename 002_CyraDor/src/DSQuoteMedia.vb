@@ -149,11 +149,11 @@ Public Class DSQuoteMedia
         ' and that error is caught and logged.
         AddHandler _applicationOptions.OptionsChanged, AddressOf OnOptionsUpdated
 
-        Dim baseProvider As SelmeRenAuthenticationProvider = New SelmeRenAuthenticationProvider(_applicationOptions)
-        Dim passwordDecorator As QouteMediaAuthenticationProviderPasswordAutoRestoreDecorator = New QouteMediaAuthenticationProviderPasswordAutoRestoreDecorator(baseProvider, _applicationOptions, New QuoteMediaPasswordStorage(_applicationOptions))
+        Dim baseProvider As QuoteMediaAuthenticationProvider = New QuoteMediaAuthenticationProvider(_applicationOptions)
+        Dim passwordDecorator As QuoteMediaAuthenticationProviderPasswordAutoRestoreDecorator = New QuoteMediaAuthenticationProviderPasswordAutoRestoreDecorator(baseProvider, _applicationOptions, New QuoteMediaPasswordStorage(_applicationOptions))
         ' The provider chain is base provider, then password auto-restore, then shared SID. The
         ' outermost wrapper is the one stored and used everywhere in this class.
-        _authenticationProvider = New QouteMediaAuthenticationProviderShareSidDecorator(passwordDecorator, _applicationOptions).WithAuthenticationUrl(AuthUrl)
+        _authenticationProvider = New QuoteMediaAuthenticationProviderShareSidDecorator(passwordDecorator, _applicationOptions).WithAuthenticationUrl(AuthUrl)
 
         ' The RTD client and the request factory below receive the same provider instance, so both
         ' use the same sign-in.
@@ -161,7 +161,7 @@ Public Class DSQuoteMedia
 
         _progressReporter = New ExcelProgressReporter
 
-        _requestFactory = New SelmeRenRequestFactory(Me, _authenticationProvider, _applicationOptions, _progressReporter, _cancellationToken)
+        _requestFactory = New QuoteMediaRequestFactory(Me, _authenticationProvider, _applicationOptions, _progressReporter, _cancellationToken)
     End Sub
     Private Sub OnOptionsUpdated(optionName As String)
         Try
@@ -437,7 +437,7 @@ Public Class DSQuoteMedia
             ' A fresh base provider is built, outside the decorator chain this class uses, and
             ' forced to sign in with the given user and password. Nothing values are passed
             ' through as given.
-            Dim auth As IAuthenticationProvider = New SelmeRenAuthenticationProvider(_applicationOptions).WithAuthenticationUrl(AuthUrl).WithUser(user).WithPassword(pass)
+            Dim auth As IAuthenticationProvider = New QuoteMediaAuthenticationProvider(_applicationOptions).WithAuthenticationUrl(AuthUrl).WithUser(user).WithPassword(pass)
             auth.ForceAuthenticate()
 
             Return auth.IsSessionValid(Nothing)

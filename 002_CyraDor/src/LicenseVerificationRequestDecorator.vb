@@ -2,7 +2,7 @@ Imports System.Data
 Imports Pelteren.Common
 
 ''' <summary>
-''' SelmeRen license verification
+''' QuoteMedia license verification
 ''' </summary>
 Public Class LicenseVerificationRequestDecorator
     Implements IDataSellerRequest

@@ -8,8 +8,8 @@ Imports System.Text.RegularExpressions
 Imports NorriRia.Utilities
 Imports Newtonsoft.Json.Linq
 Imports Pelteren.Common
-Imports SelmeRen.Streamer.Client
-Imports SelmeRen.Streamer.Common
+Imports QuoteMedia.Streamer.Client
+Imports QuoteMedia.Streamer.Common
 Imports CyraDor.inputhandler
 Imports CyraDor.RealTimeDataResults
 Imports AddinExpress.RTD
@@ -127,7 +127,7 @@ Partial Public Class XLLModule
             Try
                 ' This returns Nothing if the folder cannot be found or created, so callers must
                 ' check for it.
-                Dim appdatafolder As String = System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "SelmeRen")
+                Dim appdatafolder As String = System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "QuoteMedia")
                 If Not Directory.Exists(appdatafolder) Then Directory.CreateDirectory(appdatafolder)
                 Return appdatafolder
             Catch ex As Exception

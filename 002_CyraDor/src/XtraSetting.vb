@@ -38,11 +38,11 @@ Public Class XtraSetting
     End Sub
 
     Sub AuthUser()
-        Dim proxy = New SelmeRenAuthenticationProvider(_applicationOptions)
+        Dim proxy = New QuoteMediaAuthenticationProvider(_applicationOptions)
         ' The base provider is wrapped by the password-restore decorator, then the session-sharing
         ' decorator, and authentication goes through the outermost.
-        Dim proxy_password = New QouteMediaAuthenticationProviderPasswordAutoRestoreDecorator(proxy, _applicationOptions, New QuoteMediaPasswordStorage(_applicationOptions))
-        Dim proxy_share = New QouteMediaAuthenticationProviderShareSidDecorator(proxy_password, _applicationOptions)
+        Dim proxy_password = New QuoteMediaAuthenticationProviderPasswordAutoRestoreDecorator(proxy, _applicationOptions, New QuoteMediaPasswordStorage(_applicationOptions))
+        Dim proxy_share = New QuoteMediaAuthenticationProviderShareSidDecorator(proxy_password, _applicationOptions)
         proxy_share.ForceAuthenticate()
     End Sub
 

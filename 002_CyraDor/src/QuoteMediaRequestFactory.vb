@@ -1,10 +1,10 @@
 Imports Pelteren.Common
 
 ''' <summary>
-''' SelmeRen request factory
+''' QuoteMedia request factory
 ''' </summary>
 ''' <remarks>Add request to this class as appropriate</remarks>
-Public Class SelmeRenRequestFactory
+Public Class QuoteMediaRequestFactory
     Implements IRequestFactory
 
     ''' <summary>
@@ -34,7 +34,7 @@ Public Class SelmeRenRequestFactory
     Public Function CreateRequest(functionName As String) As IDataSellerRequest Implements IRequestFactory.CreateRequest
 
         ' Also created for HELP, where it is not used.
-        Dim defaultRequest As New DefaultSelmeRenRequest(_dataSeller, _authenticationProvider, _applicationOptions,
+        Dim defaultRequest As New DefaultQuoteMediaRequest(_dataSeller, _authenticationProvider, _applicationOptions,
                                                            _progressReporter, _cancellationToken)
 
         ' Matching ignores case. The service receives the canonical casing set below.
@@ -81,7 +81,7 @@ Public Class SelmeRenRequestFactory
 
             Case "HELP"
                 ' Returned without license check or argument validation.
-                Return New SelmeRenHelpRequest(_dataSeller)
+                Return New QuoteMediaHelpRequest(_dataSeller)
 
             ' Unlisted names get no argument validation and are sent as typed. GetData throws
             ' if the name is not in DataSeller.Functions.

@@ -7,7 +7,7 @@ Imports Pelteren.Common
 ''' <summary>
 ''' Implements sid sharing between different instances
 ''' </summary>
-Public Class QouteMediaAuthenticationProviderShareSidDecorator
+Public Class QuoteMediaAuthenticationProviderShareSidDecorator
     Implements IAuthenticationProvider
 
     ''' <summary>

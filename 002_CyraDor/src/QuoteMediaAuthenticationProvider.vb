@@ -6,9 +6,9 @@ Imports Pelteren.Common
 Imports RestSharp
 
 ''' <summary>
-''' SelmeRen authentication provider.
+''' QuoteMedia authentication provider.
 ''' </summary>
-Public Class SelmeRenAuthenticationProvider
+Public Class QuoteMediaAuthenticationProvider
     Implements IAuthenticationProvider
 
     ''' <summary>
@@ -34,7 +34,7 @@ Public Class SelmeRenAuthenticationProvider
     Private Shared sidCache As New Dictionary(Of String, UserSessionInfo)
 
     ''' <summary>
-    ''' Creates new SelmeRen authentication provider with provided settings.
+    ''' Creates new QuoteMedia authentication provider with provided settings.
     ''' </summary>
     ''' <param name="applicationOptions"></param>
     Public Sub New(applicationOptions As IApplicationOptions)
@@ -153,7 +153,7 @@ Public Class SelmeRenAuthenticationProvider
                 ' non-empty. The throw is caught below, which logs it and drops the cache
                 ' entry.
                 If Not (res?.Code IsNot Nothing AndAlso res.Code.Value = 0) OrElse String.IsNullOrEmpty(res.Sid) Then
-                    Throw New AuthenticationException($"Cannot authenticate to SelmeRen - {response.Content}")
+                    Throw New AuthenticationException($"Cannot authenticate to QuoteMedia - {response.Content}")
                 End If
                 Dim sid = res.Sid
 

@@ -5,7 +5,7 @@ Imports Pelteren.Common
 ''' Wraps another provider. When login throws AuthenticationException, it fetches the password from
 ''' cloud storage and retries exactly once.
 ''' </summary>
-Public Class QouteMediaAuthenticationProviderPasswordAutoRestoreDecorator
+Public Class QuoteMediaAuthenticationProviderPasswordAutoRestoreDecorator
     Implements IAuthenticationProvider
 
     Private ReadOnly _originalProvider As IAuthenticationProvider

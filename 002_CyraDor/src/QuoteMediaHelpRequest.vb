@@ -3,7 +3,7 @@ Imports System.Data
 ''' <summary>
 ''' Special request to get help
 ''' </summary>
-Public Class SelmeRenHelpRequest
+Public Class QuoteMediaHelpRequest
     Implements IDataSellerRequest
 
     Private _dataSeller As DataSeller

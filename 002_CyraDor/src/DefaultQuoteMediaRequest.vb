@@ -7,9 +7,9 @@ Imports System.Xml
 Imports Pelteren.Common
 
 ''' <summary>
-''' Default request - used as a wrapper around original SelmeRen web request
+''' Default request - used as a wrapper around original QuoteMedia web request
 ''' </summary>
-Public Class DefaultSelmeRenRequest
+Public Class DefaultQuoteMediaRequest
     Implements IDataSellerRequest
 
     ''' <summary>
@@ -86,7 +86,7 @@ Public Class DefaultSelmeRenRequest
         ' continues until a reply has no nextpage.
         If resultNode IsNot Nothing AndAlso resultNode.Attributes("nextpage") IsNot Nothing Then
             ' Get the next page right away
-            Dim nextPageRequest As New DefaultSelmeRenRequest(_dataSeller, _authenticationProvider, _applicationOptions,
+            Dim nextPageRequest As New DefaultQuoteMediaRequest(_dataSeller, _authenticationProvider, _applicationOptions,
                                                                 _progressReporter, _cancellationToken)
             ' Either the caller's page plus 1, or the server's pagenumber plus 1 (pagenumber
             ' "1" gives page 2). Integer.Parse throws on a non-numeric page.
