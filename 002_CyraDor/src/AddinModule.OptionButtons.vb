@@ -401,7 +401,7 @@ Partial Public Class AddinModule
                 oldValue = rc.Value
             End If
 
-            Dim t As String = getDate()
+            getDate()
             Try
                 rc.Formula2R1C1 = String.Format("={0}(qsOptionSymbol(""MSFT:US"",""", "qsExtrinsicValue") & getDate() & """ ,""c"",MROUND(qsLastPrice(""MSFT:US""),5)))"
             Catch ex As Exception
@@ -423,7 +423,6 @@ Partial Public Class AddinModule
     Private Function getDate() As String
         Dim dayofthisweek As New Date
         Dim today As Object
-        Dim rdate As String
         ' WEEKDAY counts Sunday as 1 through Saturday as 7, so 6-WEEKDAY moves to Friday. A
         ' Wednesday (4) adds 2 days, and a Saturday (7) adds -1, which gives the Friday just past.
         today = ExcelApp.Evaluate("TODAY()+(6-WEEKDAY(TODAY()))")
@@ -433,8 +432,7 @@ Partial Public Class AddinModule
         ' CStr formats the date by the current culture. The same Friday therefore reads
         ' differently on machines with different regional settings, and the formula passes that
         ' text on as it is.
-        rdate = CStr(dayofthisweek)
-        Return rdate
+        Return CStr(dayofthisweek)
     End Function
     Private Function getlatestoptionsymbol() As String
         Dim latestoptionsymbol As String = ""

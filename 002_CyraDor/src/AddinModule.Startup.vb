@@ -322,7 +322,6 @@ Partial Public Class AddinModule
         End Try
 
 
-        Dim file As String = Guid.NewGuid().ToString()
         Try
 
             If CheckSettingPage = True Then
@@ -419,7 +418,6 @@ Partial Public Class AddinModule
         Dim CorrectF As String = Replace(wrongformat, "mm", "m")
         CorrectF = Replace(CorrectF, "dd", "d")
         CorrectF = Replace(CorrectF, "hh", "HH")
-        CorrectF = CorrectF
         Return CorrectF
     End Function
 
@@ -571,8 +569,7 @@ Partial Public Class AddinModule
         .ThetaP = p.Theta, .RhoP = p.Rho, .VegaP = p.Vega, .ImpliedVolatalityP = p.ImpliedVolatality, .ExpiryDate = c.ExpiryDate}
 
             Dim joinedList As List(Of QuotesList) = mergedOptions.ToList()
-            Dim dtCalls As DataTable = ToDataTable(joinedList)
-            Return dtCalls
+            Return ToDataTable(joinedList)
         Catch ex As Exception
             ' On any error the function returns Nothing instead of a table.
             Exit Function
@@ -610,13 +607,9 @@ Partial Public Class AddinModule
              .CallPut = calldata.Field(Of String)("callput"),
              .ExpiryDate = calldata.Field(Of String)("expirydate")}
 
-        Dim lstcalloptions As List(Of Quotes) =
-  options _
+        Return options _
       .Where(Function(x) x.CallPut = CallPutType) _
       .ToList()
-
-
-        Return lstcalloptions
 
 
     End Function
