@@ -315,7 +315,7 @@ Partial Public Class AddinModule
 
             ' A version such as "16.0" has no ":", so the whole string goes to Int and yields 16.
             ' Any failure in this block sets 14.
-            excelversion = Int((Split(ExcelApp.Version.ToString, ":"))(0))
+            excelversion = Int((Split(ExcelApp.Version, ":"))(0))
             LogMessageToFile(excelversion)
         Catch ex As Exception
             excelversion = 14
