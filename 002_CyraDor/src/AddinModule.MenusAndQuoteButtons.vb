@@ -17,8 +17,8 @@ Partial Public Class AddinModule
 
             ' Functions are read from the XLL container type every time a menu is built.
             ' Button_OnClick repeats the same lookup, so both must use the same type.
-            Dim dafcType As Type = GetType(XLLBrokersAdditionalModule.XLLContainer)
-            Dim allFunctions = FunctionRepository.GetFunctions(dafcType)
+            Dim containerType As Type = GetType(XLLBrokersAdditionalModule.XLLContainer)
+            Dim allFunctions = FunctionRepository.GetFunctions(containerType)
 
             ' Sorting before filtering gives the same order as the reverse, because Where keeps
             ' order. Items appear alphabetically by Description.
@@ -58,8 +58,8 @@ Partial Public Class AddinModule
             If ribbonButton Is Nothing Then
                 Return
             End If
-            Dim dafcType As Type = GetType(XLLBrokersAdditionalModule.XLLContainer)
-            Dim allFunctions = FunctionRepository.GetFunctions(dafcType)
+            Dim containerType As Type = GetType(XLLBrokersAdditionalModule.XLLContainer)
+            Dim allFunctions = FunctionRepository.GetFunctions(containerType)
 
             ' For example, Id "adxRibbonButton_qsBeta" gives "qsBeta". When no function matches,
             ' func is Nothing, and func?.Example passes Nothing to the cell.

@@ -45,8 +45,8 @@ Partial Public Class AddinModule
         ' The wizard result comes back as an Object, and Not converts it to Boolean at run time; a
         ' False result is treated as a cancel. The sample formula is already in the cell by now,
         ' so a cancel has to be undone explicitly.
-        Dim dno As Object = [ActiveCell].FunctionWizard()
-        If Not dno Then
+        Dim wizardResult As Object = [ActiveCell].FunctionWizard()
+        If Not wizardResult Then
             retainLastValue(currentFormula, currentValue, [ActiveCell])
         End If
     End Sub
@@ -66,8 +66,8 @@ Partial Public Class AddinModule
             currentValue = [ActiveCell].Value(Missing.Value)
         End If
         [ActiveCell].FormulaR1C1 = "=" & "qsOptionAskPrice(qsOptionSymbol(""" & "MSFT:US" & """,""" & getDate() & """,""c"",MROUND(qsLastPrice(""" & "MSFT:US" & """),5)))"
-        Dim dno As Object = [ActiveCell].FunctionWizard()
-        If Not dno Then
+        Dim wizardResult As Object = [ActiveCell].FunctionWizard()
+        If Not wizardResult Then
             retainLastValue(currentFormula, currentValue, [ActiveCell])
         End If
     End Sub
@@ -86,8 +86,8 @@ Partial Public Class AddinModule
             currentValue = [ActiveCell].Value(Missing.Value)
         End If
         [ActiveCell].FormulaR1C1 = "=" & "qsOptionOpenPrice(qsOptionSymbol(""" & "MSFT:US" & """,""" & getDate() & """,""c"",MROUND(qsLastPrice(""" & "MSFT:US" & """),5)))"
-        Dim dno As Object = [ActiveCell].FunctionWizard()
-        If Not dno Then
+        Dim wizardResult As Object = [ActiveCell].FunctionWizard()
+        If Not wizardResult Then
             retainLastValue(currentFormula, currentValue, [ActiveCell])
         End If
     End Sub
@@ -106,8 +106,8 @@ Partial Public Class AddinModule
             currentValue = [ActiveCell].Value(Missing.Value)
         End If
         [ActiveCell].FormulaR1C1 = "=" & "qsOptionChange(qsOptionSymbol(""" & "MSFT:US" & """,""" & getDate() & """,""c"",MROUND(qsLastPrice(""" & "MSFT:US" & """),5)))"
-        Dim dno As Object = [ActiveCell].FunctionWizard()
-        If Not dno Then
+        Dim wizardResult As Object = [ActiveCell].FunctionWizard()
+        If Not wizardResult Then
             retainLastValue(currentFormula, currentValue, [ActiveCell])
         End If
     End Sub
@@ -126,8 +126,8 @@ Partial Public Class AddinModule
             currentValue = [ActiveCell].Value(Missing.Value)
         End If
         [ActiveCell].FormulaR1C1 = "=" & "qsOptionPercentChange(qsOptionSymbol(""" & "MSFT:US" & """,""" & getDate() & """,""c"",MROUND(qsLastPrice(""" & "MSFT:US" & """),5)))"
-        Dim dno As Object = [ActiveCell].FunctionWizard()
-        If Not dno Then
+        Dim wizardResult As Object = [ActiveCell].FunctionWizard()
+        If Not wizardResult Then
             retainLastValue(currentFormula, currentValue, [ActiveCell])
         End If
     End Sub
@@ -146,8 +146,8 @@ Partial Public Class AddinModule
             currentValue = [ActiveCell].Value(Missing.Value)
         End If
         [ActiveCell].FormulaR1C1 = "=" & "qsOptionVolume(qsOptionSymbol(""" & "MSFT:US" & """,""" & getDate() & """,""c"",MROUND(qsLastPrice(""" & "MSFT:US" & """),5)))"
-        Dim dno As Object = [ActiveCell].FunctionWizard()
-        If Not dno Then
+        Dim wizardResult As Object = [ActiveCell].FunctionWizard()
+        If Not wizardResult Then
             retainLastValue(currentFormula, currentValue, [ActiveCell])
         End If
     End Sub
@@ -166,8 +166,8 @@ Partial Public Class AddinModule
             currentValue = [ActiveCell].Value(Missing.Value)
         End If
         [ActiveCell].FormulaR1C1 = "=" & "qsOptionPreviousClose(qsOptionSymbol(""" & "MSFT:US" & """,""" & getDate() & """,""c"",MROUND(qsLastPrice(""" & "MSFT:US" & """),5)))"
-        Dim dno As Object = [ActiveCell].FunctionWizard()
-        If Not dno Then
+        Dim wizardResult As Object = [ActiveCell].FunctionWizard()
+        If Not wizardResult Then
             retainLastValue(currentFormula, currentValue, [ActiveCell])
         End If
     End Sub
@@ -186,8 +186,8 @@ Partial Public Class AddinModule
             currentValue = [ActiveCell].Value(Missing.Value)
         End If
         [ActiveCell].FormulaR1C1 = "=" & "qsOptionLowPrice(qsOptionSymbol(""" & "MSFT:US" & """,""" & getDate() & """,""c"",MROUND(qsLastPrice(""" & "MSFT:US" & """),5)))"
-        Dim dno As Object = [ActiveCell].FunctionWizard()
-        If Not dno Then
+        Dim wizardResult As Object = [ActiveCell].FunctionWizard()
+        If Not wizardResult Then
             retainLastValue(currentFormula, currentValue, [ActiveCell])
         End If
     End Sub
@@ -206,8 +206,8 @@ Partial Public Class AddinModule
             currentValue = [ActiveCell].Value(Missing.Value)
         End If
         [ActiveCell].FormulaR1C1 = "=" & "qsOptionHighPrice(qsOptionSymbol(""" & "MSFT:US" & """,""" & getDate() & """,""c"",MROUND(qsLastPrice(""" & "MSFT:US" & """),5)))"
-        Dim dno As Object = [ActiveCell].FunctionWizard()
-        If Not dno Then
+        Dim wizardResult As Object = [ActiveCell].FunctionWizard()
+        If Not wizardResult Then
             retainLastValue(currentFormula, currentValue, [ActiveCell])
         End If
     End Sub
@@ -226,8 +226,8 @@ Partial Public Class AddinModule
             currentValue = [ActiveCell].Value(Missing.Value)
         End If
         [ActiveCell].FormulaR1C1 = "=" & "qsDelta(qsOptionSymbol(""" & "MSFT:US" & """,""" & getDate() & """,""c"",MROUND(qsLastPrice(""" & "MSFT:US" & """),5)))"
-        Dim dno As Object = [ActiveCell].FunctionWizard()
-        If Not dno Then
+        Dim wizardResult As Object = [ActiveCell].FunctionWizard()
+        If Not wizardResult Then
             retainLastValue(currentFormula, currentValue, [ActiveCell])
         End If
     End Sub
@@ -246,8 +246,8 @@ Partial Public Class AddinModule
             currentValue = [ActiveCell].Value(Missing.Value)
         End If
         [ActiveCell].FormulaR1C1 = "=" & "qsOptionGamma(qsOptionSymbol(""" & "MSFT:US" & """,""" & getDate() & """,""c"",MROUND(qsLastPrice(""" & "MSFT:US" & """),5)))"
-        Dim dno As Object = [ActiveCell].FunctionWizard()
-        If Not dno Then
+        Dim wizardResult As Object = [ActiveCell].FunctionWizard()
+        If Not wizardResult Then
             retainLastValue(currentFormula, currentValue, [ActiveCell])
         End If
     End Sub
@@ -266,8 +266,8 @@ Partial Public Class AddinModule
             currentValue = [ActiveCell].Value(Missing.Value)
         End If
         [ActiveCell].FormulaR1C1 = "=" & "qsOptionTheta(qsOptionSymbol(""" & "MSFT:US" & """,""" & getDate() & """,""c"",MROUND(qsLastPrice(""" & "MSFT:US" & """),5)))"
-        Dim dno As Object = [ActiveCell].FunctionWizard()
-        If Not dno Then
+        Dim wizardResult As Object = [ActiveCell].FunctionWizard()
+        If Not wizardResult Then
             retainLastValue(currentFormula, currentValue, [ActiveCell])
         End If
     End Sub
@@ -286,8 +286,8 @@ Partial Public Class AddinModule
             currentValue = [ActiveCell].Value(Missing.Value)
         End If
         [ActiveCell].FormulaR1C1 = "=" & "qsOptionVega(qsOptionSymbol(""" & "MSFT:US" & """,""" & getDate() & """,""c"",MROUND(qsLastPrice(""" & "MSFT:US" & """),5)))"
-        Dim dno As Object = [ActiveCell].FunctionWizard()
-        If Not dno Then
+        Dim wizardResult As Object = [ActiveCell].FunctionWizard()
+        If Not wizardResult Then
             retainLastValue(currentFormula, currentValue, [ActiveCell])
         End If
     End Sub
@@ -306,8 +306,8 @@ Partial Public Class AddinModule
             currentValue = [ActiveCell].Value(Missing.Value)
         End If
         [ActiveCell].FormulaR1C1 = "=" & "qsOptionRho(qsOptionSymbol(""" & "MSFT:US" & """,""" & getDate() & """,""c"",MROUND(qsLastPrice(""" & "MSFT:US" & """),5)))"
-        Dim dno As Object = [ActiveCell].FunctionWizard()
-        If Not dno Then
+        Dim wizardResult As Object = [ActiveCell].FunctionWizard()
+        If Not wizardResult Then
             retainLastValue(currentFormula, currentValue, [ActiveCell])
         End If
     End Sub
@@ -326,8 +326,8 @@ Partial Public Class AddinModule
             currentValue = [ActiveCell].Value(Missing.Value)
         End If
         [ActiveCell].FormulaR1C1 = "=" & "qsOptionImplied(qsOptionSymbol(""" & "MSFT:US" & """,""" & getDate() & """,""c"",MROUND(qsLastPrice(""" & "MSFT:US" & """),5)))"
-        Dim dno As Object = [ActiveCell].FunctionWizard()
-        If Not dno Then
+        Dim wizardResult As Object = [ActiveCell].FunctionWizard()
+        If Not wizardResult Then
             retainLastValue(currentFormula, currentValue, [ActiveCell])
         End If
     End Sub
@@ -346,8 +346,8 @@ Partial Public Class AddinModule
             currentValue = [ActiveCell].Value(Missing.Value)
         End If
         [ActiveCell].FormulaR1C1 = "=" & "qsOptionOpenInterest(qsOptionSymbol(""" & "MSFT:US" & """,""" & getDate() & """,""c"",MROUND(qsLastPrice(""" & "MSFT:US" & """),5)))"
-        Dim dno As Object = [ActiveCell].FunctionWizard()
-        If Not dno Then
+        Dim wizardResult As Object = [ActiveCell].FunctionWizard()
+        If Not wizardResult Then
             retainLastValue(currentFormula, currentValue, [ActiveCell])
         End If
     End Sub
@@ -417,8 +417,8 @@ Partial Public Class AddinModule
             currentValue = [ActiveCell].Value(Missing.Value)
         End If
         [ActiveCell].FormulaR1C1 = "=" & "qsSymbol" & "(""" & "MSFT:US" & """)"
-        Dim dno As Object = [ActiveCell].FunctionWizard()
-        If Not dno Then
+        Dim wizardResult As Object = [ActiveCell].FunctionWizard()
+        If Not wizardResult Then
             retainLastValue(currentFormula, currentValue, [ActiveCell])
         End If
     End Sub
@@ -437,8 +437,8 @@ Partial Public Class AddinModule
             currentValue = [ActiveCell].Value(Missing.Value)
         End If
         [ActiveCell].FormulaR1C1 = "=" & "qsName" & "(""" & "MSFT:US" & """)"
-        Dim dno As Object = [ActiveCell].FunctionWizard()
-        If Not dno Then
+        Dim wizardResult As Object = [ActiveCell].FunctionWizard()
+        If Not wizardResult Then
             retainLastValue(currentFormula, currentValue, [ActiveCell])
         End If
     End Sub
@@ -457,8 +457,8 @@ Partial Public Class AddinModule
             currentValue = [ActiveCell].Value(Missing.Value)
         End If
         [ActiveCell].FormulaR1C1 = "=" & "qsSector" & "(""" & "MSFT:US" & """)"
-        Dim dno As Object = [ActiveCell].FunctionWizard()
-        If Not dno Then
+        Dim wizardResult As Object = [ActiveCell].FunctionWizard()
+        If Not wizardResult Then
             retainLastValue(currentFormula, currentValue, [ActiveCell])
         End If
     End Sub
@@ -477,8 +477,8 @@ Partial Public Class AddinModule
             currentValue = [ActiveCell].Value(Missing.Value)
         End If
         [ActiveCell].FormulaR1C1 = "=" & "qsMarketplace" & "(""" & "MSFT:US" & """)"
-        Dim dno As Object = [ActiveCell].FunctionWizard()
-        If Not dno Then
+        Dim wizardResult As Object = [ActiveCell].FunctionWizard()
+        If Not wizardResult Then
             retainLastValue(currentFormula, currentValue, [ActiveCell])
         End If
     End Sub
@@ -497,8 +497,8 @@ Partial Public Class AddinModule
             currentValue = [ActiveCell].Value(Missing.Value)
         End If
         [ActiveCell].FormulaR1C1 = "=" & "qsCurrency" & "(""" & "MSFT:US" & """)"
-        Dim dno As Object = [ActiveCell].FunctionWizard()
-        If Not dno Then
+        Dim wizardResult As Object = [ActiveCell].FunctionWizard()
+        If Not wizardResult Then
             retainLastValue(currentFormula, currentValue, [ActiveCell])
         End If
     End Sub
@@ -517,8 +517,8 @@ Partial Public Class AddinModule
             currentValue = [ActiveCell].Value(Missing.Value)
         End If
         [ActiveCell].FormulaR1C1 = "=" & "qsExchange" & "(""" & "MSFT:US" & """)"
-        Dim dno As Object = [ActiveCell].FunctionWizard()
-        If Not dno Then
+        Dim wizardResult As Object = [ActiveCell].FunctionWizard()
+        If Not wizardResult Then
             retainLastValue(currentFormula, currentValue, [ActiveCell])
         End If
     End Sub
@@ -537,8 +537,8 @@ Partial Public Class AddinModule
             currentValue = [ActiveCell].Value(Missing.Value)
         End If
         [ActiveCell].FormulaR1C1 = "=" & "qsIndustry" & "(""" & "MSFT:US" & """)"
-        Dim dno As Object = [ActiveCell].FunctionWizard()
-        If Not dno Then
+        Dim wizardResult As Object = [ActiveCell].FunctionWizard()
+        If Not wizardResult Then
             retainLastValue(currentFormula, currentValue, [ActiveCell])
         End If
     End Sub
@@ -557,8 +557,8 @@ Partial Public Class AddinModule
             currentValue = [ActiveCell].Value(Missing.Value)
         End If
         [ActiveCell].FormulaR1C1 = "=" & "qsSubIndustry" & "(""" & "MSFT:US" & """)"
-        Dim dno As Object = [ActiveCell].FunctionWizard()
-        If Not dno Then
+        Dim wizardResult As Object = [ActiveCell].FunctionWizard()
+        If Not wizardResult Then
             retainLastValue(currentFormula, currentValue, [ActiveCell])
         End If
     End Sub

@@ -422,13 +422,13 @@ Partial Public Class AddinModule
     ''' </summary>
     Private Function getDate() As String
         Dim dayofthisweek As New Date
-        Dim today As Object
+        Dim fridaySerial As Object
         ' WEEKDAY counts Sunday as 1 through Saturday as 7, so 6-WEEKDAY moves to Friday. A
         ' Wednesday (4) adds 2 days, and a Saturday (7) adds -1, which gives the Friday just past.
-        today = ExcelApp.Evaluate("TODAY()+(6-WEEKDAY(TODAY()))")
+        fridaySerial = ExcelApp.Evaluate("TODAY()+(6-WEEKDAY(TODAY()))")
         ' Evaluate hands back the date as an Excel serial number, so it has to be turned into a
         ' Date with FromOADate.
-        dayofthisweek = Date.FromOADate(today)
+        dayofthisweek = Date.FromOADate(fridaySerial)
         ' CStr formats the date by the current culture. The same Friday therefore reads
         ' differently on machines with different regional settings, and the formula passes that
         ' text on as it is.
@@ -457,11 +457,11 @@ Partial Public Class AddinModule
 
     Private Sub adxRibbonButtonfunction_OnClick(sender As Object, control As IRibbonControl, pressed As Boolean) Handles adxRibbonButtonfunction.OnClick
         Try
-            Dim Checkboxclick As Boolean
+            Dim IsOpen As Boolean
             ' A new query builder form is opened only when CheckOpened reports no form by that
             ' name, which keeps this button from stacking duplicate windows.
-            Checkboxclick = CheckOpened("XtraFormQueryBuilder")
-            If Checkboxclick = False Then
+            IsOpen = CheckOpened("XtraFormQueryBuilder")
+            If IsOpen = False Then
                 Dim newXtraForm As New XtraFormQueryBuilder("https://functions.example/excel-app/functions/list", False)
                 newXtraForm.Show()
             End If
