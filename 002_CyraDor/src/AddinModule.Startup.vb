@@ -579,10 +579,10 @@ Partial Public Class AddinModule
 
 
     ''' <summary>
-    ''' The filter compares the "callput" column to CallPutType exactly and is case-sensitive, so
+    ''' The filter compares the "callput" column to callPut exactly and is case-sensitive, so
     ''' the caller must pass the same spelling the table uses, such as the shared "Call" value.
     ''' </summary>
-    Shared Function SeparateListByOptionType(ByVal mydatatable As DataTable, ByVal CallPutType As String) As List(Of Quotes)
+    Shared Function SeparateListByOptionType(ByVal mydatatable As DataTable, ByVal callPut As String) As List(Of Quotes)
 
 
         Dim options =
@@ -608,7 +608,7 @@ Partial Public Class AddinModule
              .ExpiryDate = calldata.Field(Of String)("expirydate")}
 
         Return options _
-      .Where(Function(x) x.CallPut = CallPutType) _
+      .Where(Function(x) x.CallPut = callPut) _
       .ToList()
 
 
