@@ -197,26 +197,26 @@ Partial Public Class TechnicalIndicatorFunctions
     ''' </summary>
     Public Shared Function TRANGE(Data As Object)
         Dim OHLCArray As Array = TechnicalCommonMethods.OHLCDoubleData(Data)
-        Dim Open_Price() As Double = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
-        Dim High_Price() As Double
+        Dim High_Price() As Double = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
         Dim Low_Price() As Double
+        Dim Close_Price() As Double
         For i = 0 To UBound(OHLCArray, 1)
-            Open_Price(i) = OHLCArray(i, 0)
-        Next
-
-        High_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
-        For i = 0 To UBound(OHLCArray, 1)
-            High_Price(i) = OHLCArray(i, 1)
+            High_Price(i) = OHLCArray(i, 0)
         Next
 
         Low_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
         For i = 0 To UBound(OHLCArray, 1)
-            Low_Price(i) = OHLCArray(i, 2)
+            Low_Price(i) = OHLCArray(i, 1)
         Next
 
-        Array.Reverse(Low_Price)
-        Array.Reverse(Open_Price)
+        Close_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        For i = 0 To UBound(OHLCArray, 1)
+            Close_Price(i) = OHLCArray(i, 2)
+        Next
+
+        Array.Reverse(Close_Price)
         Array.Reverse(High_Price)
+        Array.Reverse(Low_Price)
         ' The result count follows the same rule as the pattern functions, but the buffer holds
         ' Doubles.
         Dim lookBackPeriod As Integer = UBound(OHLCArray, 1) - TrueRangeLookback() + 1
@@ -227,7 +227,7 @@ Partial Public Class TechnicalIndicatorFunctions
 
         'START TA FUNCTION'
 
-        rc = TrueRange(0, UBound(OHLCArray, 1), Open_Price, High_Price, Low_Price, outBegIdx, outNBElement, Value)
+        rc = TrueRange(0, UBound(OHLCArray, 1), High_Price, Low_Price, Close_Price, outBegIdx, outNBElement, Value)
 
         'END TA FUNCTION'
         Array.Reverse(Value)
@@ -240,26 +240,26 @@ Partial Public Class TechnicalIndicatorFunctions
     ''' </summary>
     Public Shared Function NATR(Data As Object, days As Integer)
         Dim OHLCArray As Array = TechnicalCommonMethods.OHLCDoubleData(Data)
-        Dim Open_Price() As Double = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
-        Dim High_Price() As Double
+        Dim High_Price() As Double = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
         Dim Low_Price() As Double
+        Dim Close_Price() As Double
         For i = 0 To UBound(OHLCArray, 1)
-            Open_Price(i) = OHLCArray(i, 0)
-        Next
-
-        High_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
-        For i = 0 To UBound(OHLCArray, 1)
-            High_Price(i) = OHLCArray(i, 1)
+            High_Price(i) = OHLCArray(i, 0)
         Next
 
         Low_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
         For i = 0 To UBound(OHLCArray, 1)
-            Low_Price(i) = OHLCArray(i, 2)
+            Low_Price(i) = OHLCArray(i, 1)
         Next
 
-        Array.Reverse(Low_Price)
-        Array.Reverse(Open_Price)
+        Close_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        For i = 0 To UBound(OHLCArray, 1)
+            Close_Price(i) = OHLCArray(i, 2)
+        Next
+
+        Array.Reverse(Close_Price)
         Array.Reverse(High_Price)
+        Array.Reverse(Low_Price)
 
         Dim timePeriod As Integer
 
@@ -280,7 +280,7 @@ Partial Public Class TechnicalIndicatorFunctions
         Dim rc As TicTacTec.TA.Library.Core.RetCode
         'START TA FUNCTION'
 
-        rc = TicTacTec.TA.Library.Core.Natr(0, UBound(OHLCArray, 1), Open_Price, High_Price, Low_Price, timePeriod, outBegIdx, outNBElement, Value)
+        rc = TicTacTec.TA.Library.Core.Natr(0, UBound(OHLCArray, 1), High_Price, Low_Price, Close_Price, timePeriod, outBegIdx, outNBElement, Value)
 
         'END TA FUNCTION'
         Array.Reverse(Value)
@@ -294,26 +294,26 @@ Partial Public Class TechnicalIndicatorFunctions
     ''' </summary>
     Public Shared Function ATR(Data As Object, days As Integer)
         Dim OHLCArray As Array = TechnicalCommonMethods.OHLCDoubleData(Data)
-        Dim Open_Price() As Double = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
-        Dim High_Price() As Double
+        Dim High_Price() As Double = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
         Dim Low_Price() As Double
+        Dim Close_Price() As Double
         For i = 0 To UBound(OHLCArray, 1)
-            Open_Price(i) = OHLCArray(i, 0)
-        Next
-
-        High_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
-        For i = 0 To UBound(OHLCArray, 1)
-            High_Price(i) = OHLCArray(i, 1)
+            High_Price(i) = OHLCArray(i, 0)
         Next
 
         Low_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
         For i = 0 To UBound(OHLCArray, 1)
-            Low_Price(i) = OHLCArray(i, 2)
+            Low_Price(i) = OHLCArray(i, 1)
         Next
 
-        Array.Reverse(Low_Price)
-        Array.Reverse(Open_Price)
+        Close_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        For i = 0 To UBound(OHLCArray, 1)
+            Close_Price(i) = OHLCArray(i, 2)
+        Next
+
+        Array.Reverse(Close_Price)
         Array.Reverse(High_Price)
+        Array.Reverse(Low_Price)
 
         Dim timePeriod As Integer
 
@@ -332,7 +332,7 @@ Partial Public Class TechnicalIndicatorFunctions
         Dim rc As TicTacTec.TA.Library.Core.RetCode
         'START TA FUNCTION'
 
-        rc = TicTacTec.TA.Library.Core.Atr(0, UBound(OHLCArray, 1), Open_Price, High_Price, Low_Price, timePeriod, outBegIdx, outNBElement, Value)
+        rc = TicTacTec.TA.Library.Core.Atr(0, UBound(OHLCArray, 1), High_Price, Low_Price, Close_Price, timePeriod, outBegIdx, outNBElement, Value)
 
         'END TA FUNCTION'
         Array.Reverse(Value)
