@@ -57,16 +57,16 @@ Partial Public Class TechnicalIndicatorFunctions
             penetration = _penetration
         End If
 
-        ' Despite the name, this is the number of results: the row count minus the bars TA-Lib
+        ' This is the number of results: the row count minus the bars TA-Lib
         ' needs before its first output. For example, 100 rows give UBound 99, and a lookback of 2
         ' gives 99 - 2 + 1 = 98 results.
-        Dim lookBackPeriod As Integer = UBound(OHLCArray, 1) - CdlEveningStarLookback(penetration) + 1
+        Dim resultCount As Integer = UBound(OHLCArray, 1) - CdlEveningStarLookback(penetration) + 1
         Dim outBegIdx As Integer
         Dim outNBElement As Integer
         ' Sized exactly to the result count so that the reverse below puts no unused zero slots at
         ' the front. With exactly lookback rows the size is zero and an empty array is returned;
         ' with fewer rows the negative size makes array creation throw.
-        Dim Value(lookBackPeriod - 1) As Integer
+        Dim Value(resultCount - 1) As Integer
         Dim rc As TicTacTec.TA.Library.Core.RetCode
         'START TA FUNCTION'
 
@@ -116,10 +116,10 @@ Partial Public Class TechnicalIndicatorFunctions
 
         ' The result count is the rows minus the lookback, as in EveningStar. Here the lookback
         ' needs no argument.
-        Dim lookBackPeriod As Integer = UBound(OHLCArray, 1) - CdlHaramiCrossLookback() + 1
+        Dim resultCount As Integer = UBound(OHLCArray, 1) - CdlHaramiCrossLookback() + 1
         Dim outBegIdx As Integer
         Dim outNBElement As Integer
-        Dim Value(lookBackPeriod - 1) As Integer
+        Dim Value(resultCount - 1) As Integer
         Dim rc As TicTacTec.TA.Library.Core.RetCode
 
         'START TA FUNCTION'
@@ -177,10 +177,10 @@ Partial Public Class TechnicalIndicatorFunctions
 
         ' Same result count rule as EveningStar, with the lookback taken for the penetration
         ' actually used.
-        Dim lookBackPeriod As Integer = UBound(OHLCArray, 1) - CdlMatHoldLookback(penetration) + 1
+        Dim resultCount As Integer = UBound(OHLCArray, 1) - CdlMatHoldLookback(penetration) + 1
         Dim outBegIdx As Integer
         Dim outNBElement As Integer
-        Dim Value(lookBackPeriod - 1) As Integer
+        Dim Value(resultCount - 1) As Integer
         Dim rc As TicTacTec.TA.Library.Core.RetCode
         'START TA FUNCTION'
 
@@ -219,10 +219,10 @@ Partial Public Class TechnicalIndicatorFunctions
         Array.Reverse(Low_Price)
         ' The result count follows the same rule as the pattern functions, but the buffer holds
         ' Doubles.
-        Dim lookBackPeriod As Integer = UBound(OHLCArray, 1) - TrueRangeLookback() + 1
+        Dim resultCount As Integer = UBound(OHLCArray, 1) - TrueRangeLookback() + 1
         Dim outBegIdx As Integer
         Dim outNBElement As Integer
-        Dim Value(lookBackPeriod - 1) As Double
+        Dim Value(resultCount - 1) As Double
         Dim rc As TicTacTec.TA.Library.Core.RetCode
 
         'START TA FUNCTION'
@@ -273,10 +273,10 @@ Partial Public Class TechnicalIndicatorFunctions
 
         ' Result count for the chosen period, so a longer period gives fewer results. With a
         ' lookback of 14, 100 rows give 86 values.
-        Dim lookBackPeriod As Integer = UBound(OHLCArray, 1) - NatrLookback(timePeriod) + 1
+        Dim resultCount As Integer = UBound(OHLCArray, 1) - NatrLookback(timePeriod) + 1
         Dim outBegIdx As Integer
         Dim outNBElement As Integer
-        Dim Value(lookBackPeriod - 1) As Double
+        Dim Value(resultCount - 1) As Double
         Dim rc As TicTacTec.TA.Library.Core.RetCode
         'START TA FUNCTION'
 
@@ -325,10 +325,10 @@ Partial Public Class TechnicalIndicatorFunctions
             timePeriod = days
         End If
 
-        Dim lookBackPeriod As Integer = UBound(OHLCArray, 1) - AtrLookback(timePeriod) + 1
+        Dim resultCount As Integer = UBound(OHLCArray, 1) - AtrLookback(timePeriod) + 1
         Dim outBegIdx As Integer
         Dim outNBElement As Integer
-        Dim Value(lookBackPeriod - 1) As Double
+        Dim Value(resultCount - 1) As Double
         Dim rc As TicTacTec.TA.Library.Core.RetCode
         'START TA FUNCTION'
 
@@ -375,10 +375,10 @@ Partial Public Class TechnicalIndicatorFunctions
 
         ' The lookback is taken from CdlXSideGap3Methods, the same function called below, so the
         ' buffer matches its output count.
-        Dim lookBackPeriod As Integer = UBound(OHLCArray, 1) - CdlXSideGap3MethodsLookback() + 1
+        Dim resultCount As Integer = UBound(OHLCArray, 1) - CdlXSideGap3MethodsLookback() + 1
         Dim outBegIdx As Integer
         Dim outNBElement As Integer
-        Dim Value(lookBackPeriod - 1) As Integer
+        Dim Value(resultCount - 1) As Integer
         Dim rc As TicTacTec.TA.Library.Core.RetCode
 
         'START TA FUNCTION'
@@ -423,10 +423,10 @@ Partial Public Class TechnicalIndicatorFunctions
         Array.Reverse(High_Price)
         Array.Reverse(Low_Price)
 
-        Dim lookBackPeriod As Integer = UBound(OHLCArray, 1) - CdlUpsideGap2CrowsLookback() + 1
+        Dim resultCount As Integer = UBound(OHLCArray, 1) - CdlUpsideGap2CrowsLookback() + 1
         Dim outBegIdx As Integer
         Dim outNBElement As Integer
-        Dim Value(lookBackPeriod - 1) As Integer
+        Dim Value(resultCount - 1) As Integer
         Dim rc As TicTacTec.TA.Library.Core.RetCode
 
         'START TA FUNCTION'
@@ -471,10 +471,10 @@ Partial Public Class TechnicalIndicatorFunctions
         Array.Reverse(High_Price)
         Array.Reverse(Low_Price)
 
-        Dim lookBackPeriod As Integer = UBound(OHLCArray, 1) - CdlStalledPatternLookback() + 1
+        Dim resultCount As Integer = UBound(OHLCArray, 1) - CdlStalledPatternLookback() + 1
         Dim outBegIdx As Integer
         Dim outNBElement As Integer
-        Dim Value(lookBackPeriod - 1) As Integer
+        Dim Value(resultCount - 1) As Integer
         Dim rc As TicTacTec.TA.Library.Core.RetCode
 
         'START TA FUNCTION'
@@ -519,10 +519,10 @@ Partial Public Class TechnicalIndicatorFunctions
         Array.Reverse(High_Price)
         Array.Reverse(Low_Price)
 
-        Dim lookBackPeriod As Integer = UBound(OHLCArray, 1) - CdlUnique3RiverLookback() + 1
+        Dim resultCount As Integer = UBound(OHLCArray, 1) - CdlUnique3RiverLookback() + 1
         Dim outBegIdx As Integer
         Dim outNBElement As Integer
-        Dim Value(lookBackPeriod - 1) As Integer
+        Dim Value(resultCount - 1) As Integer
         Dim rc As TicTacTec.TA.Library.Core.RetCode
 
         'START TA FUNCTION'
@@ -567,10 +567,10 @@ Partial Public Class TechnicalIndicatorFunctions
         Array.Reverse(High_Price)
         Array.Reverse(Low_Price)
 
-        Dim lookBackPeriod As Integer = UBound(OHLCArray, 1) - CdlTristarLookback() + 1
+        Dim resultCount As Integer = UBound(OHLCArray, 1) - CdlTristarLookback() + 1
         Dim outBegIdx As Integer
         Dim outNBElement As Integer
-        Dim Value(lookBackPeriod - 1) As Integer
+        Dim Value(resultCount - 1) As Integer
         Dim rc As TicTacTec.TA.Library.Core.RetCode
 
         'START TA FUNCTION'
