@@ -13,7 +13,7 @@ Partial Public Class TechnicalIndicatorFunctions
         Dim OHLCArray As Array = TechnicalCommonMethods.OHLCDoubleData(Data)
         ' Length is UBound + 1, one slot per row. Rows are dimension 0, and columns 0 to 3 are
         ' read as open, high, low and close.
-        Dim Open_Price() As Double = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Dim Open_Price() As Double = New Double(OHLCArray.GetUpperBound(0)) {}
         Dim High_Price() As Double
         Dim Low_Price() As Double
         Dim Close_Price() As Double
@@ -21,17 +21,17 @@ Partial Public Class TechnicalIndicatorFunctions
             Open_Price(i) = OHLCArray(i, 0)
         Next
 
-        High_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        High_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
             High_Price(i) = OHLCArray(i, 1)
         Next
 
-        Low_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Low_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
             Low_Price(i) = OHLCArray(i, 2)
         Next
 
-        Close_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Close_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
             Close_Price(i) = OHLCArray(i, 3)
         Next
@@ -86,7 +86,7 @@ Partial Public Class TechnicalIndicatorFunctions
     ''' </summary>
     Public Shared Function HaramiCross(Data As Object)
         Dim OHLCArray As Array = TechnicalCommonMethods.OHLCDoubleData(Data)
-        Dim Open_Price() As Double = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Dim Open_Price() As Double = New Double(OHLCArray.GetUpperBound(0)) {}
         Dim High_Price() As Double
         Dim Low_Price() As Double
         Dim Close_Price() As Double
@@ -94,17 +94,17 @@ Partial Public Class TechnicalIndicatorFunctions
             Open_Price(i) = OHLCArray(i, 0)
         Next
 
-        High_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        High_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
             High_Price(i) = OHLCArray(i, 1)
         Next
 
-        Low_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Low_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
             Low_Price(i) = OHLCArray(i, 2)
         Next
 
-        Close_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Close_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
             Close_Price(i) = OHLCArray(i, 3)
         Next
@@ -137,7 +137,7 @@ Partial Public Class TechnicalIndicatorFunctions
     ''' </summary>
     Public Shared Function MatHold(Data As Object, _penetration As Double)
         Dim OHLCArray As Array = TechnicalCommonMethods.OHLCDoubleData(Data)
-        Dim Open_Price() As Double = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Dim Open_Price() As Double = New Double(OHLCArray.GetUpperBound(0)) {}
         Dim High_Price() As Double
         Dim Low_Price() As Double
         Dim Close_Price() As Double
@@ -145,17 +145,17 @@ Partial Public Class TechnicalIndicatorFunctions
             Open_Price(i) = OHLCArray(i, 0)
         Next
 
-        High_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        High_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
             High_Price(i) = OHLCArray(i, 1)
         Next
 
-        Low_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Low_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
             Low_Price(i) = OHLCArray(i, 2)
         Next
 
-        Close_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Close_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
             Close_Price(i) = OHLCArray(i, 3)
         Next
@@ -197,19 +197,19 @@ Partial Public Class TechnicalIndicatorFunctions
     ''' </summary>
     Public Shared Function TRANGE(Data As Object)
         Dim OHLCArray As Array = TechnicalCommonMethods.OHLCDoubleData(Data)
-        Dim High_Price() As Double = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Dim High_Price() As Double = New Double(OHLCArray.GetUpperBound(0)) {}
         Dim Low_Price() As Double
         Dim Close_Price() As Double
         For i = 0 To UBound(OHLCArray, 1)
             High_Price(i) = OHLCArray(i, 0)
         Next
 
-        Low_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Low_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
             Low_Price(i) = OHLCArray(i, 1)
         Next
 
-        Close_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Close_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
             Close_Price(i) = OHLCArray(i, 2)
         Next
@@ -240,19 +240,19 @@ Partial Public Class TechnicalIndicatorFunctions
     ''' </summary>
     Public Shared Function NATR(Data As Object, days As Integer)
         Dim OHLCArray As Array = TechnicalCommonMethods.OHLCDoubleData(Data)
-        Dim High_Price() As Double = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Dim High_Price() As Double = New Double(OHLCArray.GetUpperBound(0)) {}
         Dim Low_Price() As Double
         Dim Close_Price() As Double
         For i = 0 To UBound(OHLCArray, 1)
             High_Price(i) = OHLCArray(i, 0)
         Next
 
-        Low_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Low_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
             Low_Price(i) = OHLCArray(i, 1)
         Next
 
-        Close_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Close_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
             Close_Price(i) = OHLCArray(i, 2)
         Next
@@ -294,19 +294,19 @@ Partial Public Class TechnicalIndicatorFunctions
     ''' </summary>
     Public Shared Function ATR(Data As Object, days As Integer)
         Dim OHLCArray As Array = TechnicalCommonMethods.OHLCDoubleData(Data)
-        Dim High_Price() As Double = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Dim High_Price() As Double = New Double(OHLCArray.GetUpperBound(0)) {}
         Dim Low_Price() As Double
         Dim Close_Price() As Double
         For i = 0 To UBound(OHLCArray, 1)
             High_Price(i) = OHLCArray(i, 0)
         Next
 
-        Low_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Low_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
             Low_Price(i) = OHLCArray(i, 1)
         Next
 
-        Close_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Close_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
             Close_Price(i) = OHLCArray(i, 2)
         Next
@@ -345,7 +345,7 @@ Partial Public Class TechnicalIndicatorFunctions
     ''' </summary>
     Public Shared Function UpsideDownGap(Data As Object)
         Dim OHLCArray As Array = TechnicalCommonMethods.OHLCDoubleData(Data)
-        Dim Open_Price() As Double = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Dim Open_Price() As Double = New Double(OHLCArray.GetUpperBound(0)) {}
         Dim High_Price() As Double
         Dim Low_Price() As Double
         Dim Close_Price() As Double
@@ -353,17 +353,17 @@ Partial Public Class TechnicalIndicatorFunctions
             Open_Price(i) = OHLCArray(i, 0)
         Next
 
-        High_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        High_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
             High_Price(i) = OHLCArray(i, 1)
         Next
 
-        Low_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Low_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
             Low_Price(i) = OHLCArray(i, 2)
         Next
 
-        Close_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Close_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
             Close_Price(i) = OHLCArray(i, 3)
         Next
@@ -395,7 +395,7 @@ Partial Public Class TechnicalIndicatorFunctions
     ''' </summary>
     Public Shared Function UpsideGap2Crows(Data As Object)
         Dim OHLCArray As Array = TechnicalCommonMethods.OHLCDoubleData(Data)
-        Dim Open_Price() As Double = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Dim Open_Price() As Double = New Double(OHLCArray.GetUpperBound(0)) {}
         Dim High_Price() As Double
         Dim Low_Price() As Double
         Dim Close_Price() As Double
@@ -403,17 +403,17 @@ Partial Public Class TechnicalIndicatorFunctions
             Open_Price(i) = OHLCArray(i, 0)
         Next
 
-        High_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        High_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
             High_Price(i) = OHLCArray(i, 1)
         Next
 
-        Low_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Low_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
             Low_Price(i) = OHLCArray(i, 2)
         Next
 
-        Close_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Close_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
             Close_Price(i) = OHLCArray(i, 3)
         Next
@@ -443,7 +443,7 @@ Partial Public Class TechnicalIndicatorFunctions
     ''' </summary>
     Public Shared Function StalledPattern(Data As Object)
         Dim OHLCArray As Array = TechnicalCommonMethods.OHLCDoubleData(Data)
-        Dim Open_Price() As Double = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Dim Open_Price() As Double = New Double(OHLCArray.GetUpperBound(0)) {}
         Dim High_Price() As Double
         Dim Low_Price() As Double
         Dim Close_Price() As Double
@@ -451,17 +451,17 @@ Partial Public Class TechnicalIndicatorFunctions
             Open_Price(i) = OHLCArray(i, 0)
         Next
 
-        High_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        High_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
             High_Price(i) = OHLCArray(i, 1)
         Next
 
-        Low_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Low_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
             Low_Price(i) = OHLCArray(i, 2)
         Next
 
-        Close_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Close_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
             Close_Price(i) = OHLCArray(i, 3)
         Next
@@ -491,7 +491,7 @@ Partial Public Class TechnicalIndicatorFunctions
     ''' </summary>
     Public Shared Function Unique3River(Data As Object)
         Dim OHLCArray As Array = TechnicalCommonMethods.OHLCDoubleData(Data)
-        Dim Open_Price() As Double = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Dim Open_Price() As Double = New Double(OHLCArray.GetUpperBound(0)) {}
         Dim High_Price() As Double
         Dim Low_Price() As Double
         Dim Close_Price() As Double
@@ -499,17 +499,17 @@ Partial Public Class TechnicalIndicatorFunctions
             Open_Price(i) = OHLCArray(i, 0)
         Next
 
-        High_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        High_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
             High_Price(i) = OHLCArray(i, 1)
         Next
 
-        Low_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Low_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
             Low_Price(i) = OHLCArray(i, 2)
         Next
 
-        Close_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Close_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
             Close_Price(i) = OHLCArray(i, 3)
         Next
@@ -539,7 +539,7 @@ Partial Public Class TechnicalIndicatorFunctions
     ''' </summary>
     Public Shared Function Tristar(Data As Object)
         Dim OHLCArray As Array = TechnicalCommonMethods.OHLCDoubleData(Data)
-        Dim Open_Price() As Double = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Dim Open_Price() As Double = New Double(OHLCArray.GetUpperBound(0)) {}
         Dim High_Price() As Double
         Dim Low_Price() As Double
         Dim Close_Price() As Double
@@ -547,17 +547,17 @@ Partial Public Class TechnicalIndicatorFunctions
             Open_Price(i) = OHLCArray(i, 0)
         Next
 
-        High_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        High_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
             High_Price(i) = OHLCArray(i, 1)
         Next
 
-        Low_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Low_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
             Low_Price(i) = OHLCArray(i, 2)
         Next
 
-        Close_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Close_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
             Close_Price(i) = OHLCArray(i, 3)
         Next
