@@ -45,13 +45,13 @@ Partial Public Class TechnicalIndicatorFunctions
         Dim tempdata As Array
         Dim RetCode As RetCode
         tempdata = TechnicalCommonMethods.OHLCDoubleData(Data)
-        Dim lowPrices(tempdata.GetUpperBound(0)) As Double
-        For i = 0 To UBound(tempdata)
-            lowPrices(i) = tempdata(i, 0)
-        Next
         Dim highPrices(tempdata.GetUpperBound(0)) As Double
         For i = 0 To UBound(tempdata)
-            highPrices(i) = tempdata(i, 1)
+            highPrices(i) = tempdata(i, 0)
+        Next
+        Dim lowPrices(tempdata.GetUpperBound(0)) As Double
+        For i = 0 To UBound(tempdata)
+            lowPrices(i) = tempdata(i, 1)
         Next
         Dim closePrices(tempdata.GetUpperBound(0)) As Double
         For i = 0 To UBound(tempdata)
@@ -60,8 +60,8 @@ Partial Public Class TechnicalIndicatorFunctions
         ' All three arrays must be flipped together; flipping only some would pair bars from
         ' different rows.
         Array.Reverse(closePrices)
-        Array.Reverse(lowPrices)
         Array.Reverse(highPrices)
+        Array.Reverse(lowPrices)
         Dim lengths As Integer
         If My.Settings.UseDefaultValuesforTech = True Then
             lengths = 14
@@ -71,7 +71,7 @@ Partial Public Class TechnicalIndicatorFunctions
         ' The ADXR lookback is longer than the ADX lookback for the same period, so on the same
         ' rows this result is shorter than the one from AverageDirectionalMovement.
         Dim outsidePriceADX(UBound(tempdata) - Core.AdxrLookback(lengths)) As Double
-        RetCode = TicTacTec.TA.Library.Core.Adxr(0, UBound(tempdata), lowPrices, highPrices, closePrices, lengths, -10, -10, outsidePriceADX)
+        RetCode = TicTacTec.TA.Library.Core.Adxr(0, UBound(tempdata), highPrices, lowPrices, closePrices, lengths, -10, -10, outsidePriceADX)
         Array.Reverse(outsidePriceADX)
         Return outsidePriceADX
     End Function
@@ -82,21 +82,21 @@ Partial Public Class TechnicalIndicatorFunctions
         Dim tempdata As Array
         Dim RetCode As RetCode
         tempdata = TechnicalCommonMethods.OHLCDoubleData(Data)
-        Dim lowPrices(tempdata.GetUpperBound(0)) As Double
-        For i = 0 To UBound(tempdata)
-            lowPrices(i) = tempdata(i, 0)
-        Next
         Dim highPrices(tempdata.GetUpperBound(0)) As Double
         For i = 0 To UBound(tempdata)
-            highPrices(i) = tempdata(i, 1)
+            highPrices(i) = tempdata(i, 0)
+        Next
+        Dim lowPrices(tempdata.GetUpperBound(0)) As Double
+        For i = 0 To UBound(tempdata)
+            lowPrices(i) = tempdata(i, 1)
         Next
         Dim closePrices(tempdata.GetUpperBound(0)) As Double
         For i = 0 To UBound(tempdata)
             closePrices(i) = tempdata(i, 2)
         Next
         Array.Reverse(closePrices)
-        Array.Reverse(lowPrices)
         Array.Reverse(highPrices)
+        Array.Reverse(lowPrices)
         Dim lengths As Integer
         If My.Settings.UseDefaultValuesforTech = True Then
             lengths = 14
@@ -104,7 +104,7 @@ Partial Public Class TechnicalIndicatorFunctions
             lengths = days
         End If
         Dim OutSidePriceADx(UBound(tempdata) - Core.AdxLookback(lengths)) As Double
-        RetCode = TicTacTec.TA.Library.Core.Adx(0, UBound(tempdata), lowPrices, highPrices, closePrices, lengths, -10, -10, OutSidePriceADx)
+        RetCode = TicTacTec.TA.Library.Core.Adx(0, UBound(tempdata), highPrices, lowPrices, closePrices, lengths, -10, -10, OutSidePriceADx)
         Array.Reverse(OutSidePriceADx)
         Return OutSidePriceADx
     End Function
@@ -115,26 +115,26 @@ Partial Public Class TechnicalIndicatorFunctions
         Dim TemporaryArray As Array
         Dim RetCode As RetCode
         TemporaryArray = TechnicalCommonMethods.OHLCDoubleData(Data)
+        Dim OpenPrices(TemporaryArray.GetUpperBound(0)) As Double
+        For i = 0 To UBound(TemporaryArray)
+            OpenPrices(i) = TemporaryArray(i, 0)
+        Next
         Dim HighPrices(TemporaryArray.GetUpperBound(0)) As Double
         For i = 0 To UBound(TemporaryArray)
-            HighPrices(i) = TemporaryArray(i, 0)
+            HighPrices(i) = TemporaryArray(i, 1)
         Next
         Dim LowPrices(TemporaryArray.GetUpperBound(0)) As Double
         For i = 0 To UBound(TemporaryArray)
-            LowPrices(i) = TemporaryArray(i, 1)
+            LowPrices(i) = TemporaryArray(i, 2)
         Next
         Dim ClosePrices(TemporaryArray.GetUpperBound(0)) As Double
         For i = 0 To UBound(TemporaryArray)
-            ClosePrices(i) = TemporaryArray(i, 2)
+            ClosePrices(i) = TemporaryArray(i, 3)
         Next
-        Dim OpenPrices(TemporaryArray.GetUpperBound(0)) As Double
-        For i = 0 To UBound(TemporaryArray)
-            OpenPrices(i) = TemporaryArray(i, 3)
-        Next
+        Array.Reverse(ClosePrices)
         Array.Reverse(OpenPrices)
         Array.Reverse(HighPrices)
         Array.Reverse(LowPrices)
-        Array.Reverse(ClosePrices)
         ' Volume comes from its own range. That range needs at least as many rows as the price
         ' range, in the same newest-first order; only the rows beside the price rows are read, so
         ' older extra rows do not shift the bars after the reversal.
@@ -154,7 +154,7 @@ Partial Public Class TechnicalIndicatorFunctions
         End If
 
         Dim OutSideADOsc(UBound(TemporaryArray) - Core.AdOscLookback(FastPeriod, SlowPeriod)) As Double
-        RetCode = TicTacTec.TA.Library.Core.AdOsc(0, UBound(TemporaryArray), LowPrices, ClosePrices, OpenPrices, Volume, FastPeriod, SlowPeriod, -10, -10, OutSideADOsc)
+        RetCode = TicTacTec.TA.Library.Core.AdOsc(0, UBound(TemporaryArray), HighPrices, LowPrices, ClosePrices, Volume, FastPeriod, SlowPeriod, -10, -10, OutSideADOsc)
         Array.Reverse(OutSideADOsc)
         Return OutSideADOsc
     End Function
@@ -165,26 +165,26 @@ Partial Public Class TechnicalIndicatorFunctions
         Dim TemporaryArray As Array
         Dim RetCode As RetCode
         TemporaryArray = TechnicalCommonMethods.OHLCDoubleData(Data)
+        Dim OpenPrices(TemporaryArray.GetUpperBound(0)) As Double
+        For i = 0 To UBound(TemporaryArray)
+            OpenPrices(i) = TemporaryArray(i, 0)
+        Next
         Dim HighPrices(TemporaryArray.GetUpperBound(0)) As Double
         For i = 0 To UBound(TemporaryArray)
-            HighPrices(i) = TemporaryArray(i, 0)
+            HighPrices(i) = TemporaryArray(i, 1)
         Next
         Dim LowPrices(TemporaryArray.GetUpperBound(0)) As Double
         For i = 0 To UBound(TemporaryArray)
-            LowPrices(i) = TemporaryArray(i, 1)
+            LowPrices(i) = TemporaryArray(i, 2)
         Next
         Dim ClosePrices(TemporaryArray.GetUpperBound(0)) As Double
         For i = 0 To UBound(TemporaryArray)
-            ClosePrices(i) = TemporaryArray(i, 2)
+            ClosePrices(i) = TemporaryArray(i, 3)
         Next
-        Dim OpenPrices(TemporaryArray.GetUpperBound(0)) As Double
-        For i = 0 To UBound(TemporaryArray)
-            OpenPrices(i) = TemporaryArray(i, 3)
-        Next
-        Array.Reverse(HighPrices)
         Array.Reverse(OpenPrices)
-        Array.Reverse(LowPrices)
         Array.Reverse(ClosePrices)
+        Array.Reverse(HighPrices)
+        Array.Reverse(LowPrices)
         Dim tempVolume As Array = TechnicalCommonMethods.VolumeDoubleData(_volume)
         Dim Volume(TemporaryArray.GetUpperBound(0)) As Double
         For i = 0 To UBound(TemporaryArray)
@@ -193,7 +193,7 @@ Partial Public Class TechnicalIndicatorFunctions
         Array.Reverse(Volume)
         ' AdLookback is zero, so the line has one value for every input row.
         Dim OutSideADLine(UBound(TemporaryArray) - Core.AdLookback()) As Double
-        RetCode = TicTacTec.TA.Library.Core.Ad(0, UBound(TemporaryArray), LowPrices, ClosePrices, OpenPrices, Volume, -10, -10, OutSideADLine)
+        RetCode = TicTacTec.TA.Library.Core.Ad(0, UBound(TemporaryArray), HighPrices, LowPrices, ClosePrices, Volume, -10, -10, OutSideADLine)
         Array.Reverse(OutSideADLine)
         Return OutSideADLine
     End Function
