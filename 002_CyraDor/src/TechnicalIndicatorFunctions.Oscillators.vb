@@ -18,27 +18,27 @@ Partial Public Class TechnicalIndicatorFunctions
         Dim resultCode As RetCode
         Dim Data2 As Array
         Data2 = TechnicalCommonMethods.OHLCDoubleData(Data)
-        Dim inReal() As Double = New Double(Data2.GetUpperBound(0)) {}
+        Dim highPrice() As Double = New Double(Data2.GetUpperBound(0)) {}
         Dim i As Integer
         For i = 0 To UBound(Data2, 1)
-            inReal(i) = Data2(i, 0)
-        Next
-        Dim highPrice() As Double = New Double(Data2.GetUpperBound(0)) {}
-        Dim k As Integer
-        For k = 0 To UBound(Data2, 1)
-            highPrice(k) = Data2(k, 1)
+            highPrice(i) = Data2(i, 0)
         Next
         Dim lowPrice() As Double = New Double(Data2.GetUpperBound(0)) {}
+        Dim k As Integer
+        For k = 0 To UBound(Data2, 1)
+            lowPrice(k) = Data2(k, 1)
+        Next
+        Dim closePrice() As Double = New Double(Data2.GetUpperBound(0)) {}
         Dim l As Integer
         For l = 0 To UBound(Data2, 1)
-            lowPrice(l) = Data2(l, 2)
+            closePrice(l) = Data2(l, 2)
         Next
         ' TA-Lib treats index 0 as the oldest bar, so the columns are flipped before the call and
         ' the output is flipped back after it. Dropping either reversal puts the results in the
         ' opposite order to the input rows.
-        Array.Reverse(lowPrice)
-        Array.Reverse(inReal)
+        Array.Reverse(closePrice)
         Array.Reverse(highPrice)
+        Array.Reverse(lowPrice)
 
         If My.Settings.UseDefaultValuesforTech = True Then 'use default values
             timePeriod = 7
@@ -58,7 +58,7 @@ Partial Public Class TechnicalIndicatorFunctions
         ' The two -10 literals fill TA-Lib's out parameters for the begin index and the element
         ' count. VB passes temporaries for them, so the values written back are dropped, and the
         ' output length relies on the lookback sizing above.
-        resultCode = Core.UltOsc(0, UBound(Data2, 1), inReal, highPrice, lowPrice, timePeriod, timePeriod1, timePeriod2, -10, -10, outReal)
+        resultCode = Core.UltOsc(0, UBound(Data2, 1), highPrice, lowPrice, closePrice, timePeriod, timePeriod1, timePeriod2, -10, -10, outReal)
         ' After the flip, the first result lines up with the first input row. Rows inside the
         ' lookback get no value, so the returned array is shorter than the input by the lookback
         ' and stops early at the end.
