@@ -112,25 +112,25 @@ Partial Public Class TechnicalIndicatorFunctions
 
     Public Shared Function TypicalPrice(ByVal Data As Object) As Object
         Dim inReal As Array = TechnicalCommonMethods.OHLCDoubleData(Data)
-        Dim Open As Double() = New Double(inReal.GetUpperBound(0)) {}
-        For i As Integer = 0 To UBound(inReal)
-            Open(i) = inReal(i, 0)
-        Next
         Dim High As Double() = New Double(inReal.GetUpperBound(0)) {}
         For i As Integer = 0 To UBound(inReal)
-            High(i) = inReal(i, 1)
+            High(i) = inReal(i, 0)
         Next
         Dim Low As Double() = New Double(inReal.GetUpperBound(0)) {}
         For i As Integer = 0 To UBound(inReal)
-            Low(i) = inReal(i, 2)
+            Low(i) = inReal(i, 1)
         Next
-        Reverse(Low)
-        Reverse(Open)
+        Dim Close As Double() = New Double(inReal.GetUpperBound(0)) {}
+        For i As Integer = 0 To UBound(inReal)
+            Close(i) = inReal(i, 2)
+        Next
+        Reverse(Close)
         Reverse(High)
+        Reverse(Low)
         ' Only columns 0 to 2 are read, and all three are reversed before the call.
         Dim outReal() As Double = New Double(UBound(inReal) - (TA.Library.Core.TypPriceLookback)) {}
         Dim retCode As TicTacTec.TA.Library.Core.RetCode = _
-        TA.Library.Core.TypPrice(0, UBound(inReal), Open, High, Low, -10, -10, outReal)
+        TA.Library.Core.TypPrice(0, UBound(inReal), High, Low, Close, -10, -10, outReal)
         Reverse(outReal)
         Return outReal
     End Function
