@@ -121,23 +121,22 @@ Public Class TechnicalCommonMethods
     End Function
 
     Public Shared Function InputCheckASeries(ByVal MyRange As Object) As Boolean
-        Dim xlRange As Object = MyRange
-        'here, xl rng. is a double array(dim as obj)
-        If xlRange.length < 15 Then
+        'here, MyRange is a double array(dim as obj)
+        If MyRange.length < 15 Then
             'and it will also handle empty rng.
             Throw New Exception("Selected data is very less, more appropriate data needed.")
         End If
-        Dim dblDat(xlRange.GetLength(0) - 1, xlRange.GetLength(1) - 1) As Double
+        Dim dblDat(MyRange.GetLength(0) - 1, MyRange.GetLength(1) - 1) As Double
         ' A trial copy turns an element that cannot convert to Double into False instead of an
         ' exception.
         Try
-            Array.Copy(xlRange, dblDat, xlRange.Length)
+            Array.Copy(MyRange, dblDat, MyRange.Length)
         Catch ex As Exception
 
             Return False
         End Try
 
-        Array.Copy(xlRange, dblDat, xlRange.Length)
+        Array.Copy(MyRange, dblDat, MyRange.Length)
         ' Width is the second-dimension upper bound plus one, and only 1 (a single series) or 4
         ' (OHLC) is accepted.
         If UBound(dblDat, 2) + 1 = 4 Or UBound(dblDat, 2) + 1 = 1 Then
@@ -153,12 +152,11 @@ Public Class TechnicalCommonMethods
     ''' four columns are required.
     ''' </summary>
     Public Shared Function InputCheckOHLC(ByVal myRange As Object) As Boolean
-        Dim xlRange As Object = myRange
 
         Try
             ' A value without a length member, such as a single cell, fails here and is caught as
             ' False.
-            If xlRange.length < 15 Then
+            If myRange.length < 15 Then
                 'and it will also handle empty rng.
                 MsgBox("Selected data is very less, more appropriate data needed.", vbExclamation, "NorriRia")
 
@@ -170,15 +168,15 @@ Public Class TechnicalCommonMethods
         End Try
 
 
-        Dim dblDat(xlRange.GetUpperBound(0) - 1, xlRange.GetUpperBound(1) - 1) As Double
+        Dim dblDat(myRange.GetUpperBound(0) - 1, myRange.GetUpperBound(1) - 1) As Double
         Try
-            Array.Copy(xlRange, dblDat, xlRange.Length)
+            Array.Copy(myRange, dblDat, myRange.Length)
         Catch ex As Exception
 
             Return False
         End Try
 
-        Array.Copy(xlRange, dblDat, xlRange.Length)
+        Array.Copy(myRange, dblDat, myRange.Length)
         If UBound(dblDat, 2) + 1 <> 4 Then
             MsgBox("Expecting four columns of data, try again.", vbExclamation, "Selmeren")
 

@@ -332,12 +332,11 @@ Partial Public Class TechnicalIndicatorFunctions
     Public Shared Function StandardDeviation(ByVal data As Object, _
                             ByVal days As Integer, _
                             ByVal NbDev As Integer) As Object
-        Dim inReal As Object = data
         ' data is indexed directly rather than through OHLCDoubleData, so it must already be a
         ' two-dimensional array. Only column 0 is read.
-        Dim inReal0() As Double = New Double(inReal.GetUpperBound(0)) {}
-        For i As Integer = 0 To UBound(inReal)
-            inReal0(i) = inReal(i, 0)
+        Dim inReal0() As Double = New Double(data.GetUpperBound(0)) {}
+        For i As Integer = 0 To UBound(data)
+            inReal0(i) = data(i, 0)
         Next
         Reverse(inReal0)
         Dim TimePeriod As Integer = Nothing
@@ -354,9 +353,9 @@ Partial Public Class TechnicalIndicatorFunctions
         Else
             NbDev = NbDev
         End If
-        Dim outReal() As Double = New Double(UBound(inReal) - (TA.Library.Core.StdDevLookback(TimePeriod, NbDev))) {}
+        Dim outReal() As Double = New Double(UBound(data) - (TA.Library.Core.StdDevLookback(TimePeriod, NbDev))) {}
         Dim retCode As TicTacTec.TA.Library.Core.RetCode = _
-        TA.Library.Core.StdDev(0, UBound(inReal), inReal0, TimePeriod, NbDev, -10, -10, outReal)
+        TA.Library.Core.StdDev(0, UBound(data), inReal0, TimePeriod, NbDev, -10, -10, outReal)
         Reverse(outReal)
         Return outReal
     End Function
@@ -364,10 +363,9 @@ Partial Public Class TechnicalIndicatorFunctions
     Public Shared Function Variance(ByVal data As Object, _
                             ByVal days As Integer, _
                             ByVal NbDev As Integer) As Object
-        Dim inReal As Object = data
-        Dim inReal0() As Double = New Double(inReal.GetUpperBound(0)) {}
-        For i As Integer = 0 To UBound(inReal)
-            inReal0(i) = inReal(i, 0)
+        Dim inReal0() As Double = New Double(data.GetUpperBound(0)) {}
+        For i As Integer = 0 To UBound(data)
+            inReal0(i) = data(i, 0)
         Next
         Reverse(inReal0)
         Dim TimePeriod As Integer = Nothing
@@ -383,9 +381,9 @@ Partial Public Class TechnicalIndicatorFunctions
         Else
             NbDev = NbDev
         End If
-        Dim outReal() As Double = New Double(UBound(inReal) - (TA.Library.Core.VarianceLookback(TimePeriod, NbDev))) {}
+        Dim outReal() As Double = New Double(UBound(data) - (TA.Library.Core.VarianceLookback(TimePeriod, NbDev))) {}
         Dim retCode As TicTacTec.TA.Library.Core.RetCode = _
-        TA.Library.Core.Variance(0, UBound(inReal), inReal0, TimePeriod, NbDev, -10, -10, outReal)
+        TA.Library.Core.Variance(0, UBound(data), inReal0, TimePeriod, NbDev, -10, -10, outReal)
         Reverse(outReal)
         Return outReal
     End Function
