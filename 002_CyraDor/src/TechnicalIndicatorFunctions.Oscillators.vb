@@ -99,8 +99,8 @@ Partial Public Class TechnicalIndicatorFunctions
             FastKPeriod = 5
             SlowKPeriod = 3
             SlowDPeriod = 3
-            SlowKMAType = 0
-            SlowDMAType = 0
+            SlowKMAType = MAType.Sma
+            SlowDMAType = MAType.Sma
         Else 'use defined values
             FastKPeriod = FastKPeriod
             SlowKPeriod = SlowKPeriod

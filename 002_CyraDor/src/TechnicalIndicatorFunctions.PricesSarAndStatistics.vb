@@ -306,7 +306,7 @@ Partial Public Class TechnicalIndicatorFunctions
         If My.Settings.UseDefaultValuesforTech Then
             FastKPeriod = 5
             FastDPeriod = 3
-            FastDMAType = 0
+            FastDMAType = TA.Library.Core.MAType.Sma
         Else
             FastKPeriod = FastKPeriod
             FastDPeriod = FastDPeriod
