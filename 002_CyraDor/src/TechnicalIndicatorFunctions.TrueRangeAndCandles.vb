@@ -13,7 +13,7 @@ Partial Public Class TechnicalIndicatorFunctions
         Dim OHLCArray As Array = TechnicalCommonMethods.OHLCDoubleData(Data)
         ' Length is UBound + 1, one slot per row. Rows are dimension 0, and columns 0 to 3 are
         ' read as open, high, low and close.
-        Dim Open_Price() As Double = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Dim Open_Price() As Double = New Double(OHLCArray.GetUpperBound(0)) {}
         Dim High_Price() As Double
         Dim Low_Price() As Double
         Dim Close_Price() As Double
@@ -21,17 +21,17 @@ Partial Public Class TechnicalIndicatorFunctions
             Open_Price(i) = OHLCArray(i, 0)
         Next
 
-        High_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        High_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
             High_Price(i) = OHLCArray(i, 1)
         Next
 
-        Low_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Low_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
             Low_Price(i) = OHLCArray(i, 2)
         Next
 
-        Close_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Close_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
             Close_Price(i) = OHLCArray(i, 3)
         Next
@@ -57,16 +57,16 @@ Partial Public Class TechnicalIndicatorFunctions
             penetration = _penetration
         End If
 
-        ' Despite the name, this is the number of results: the row count minus the bars TA-Lib
+        ' This is the number of results: the row count minus the bars TA-Lib
         ' needs before its first output. For example, 100 rows give UBound 99, and a lookback of 2
         ' gives 99 - 2 + 1 = 98 results.
-        Dim lookBackPeriod As Integer = UBound(OHLCArray, 1) - CdlEveningStarLookback(penetration) + 1
+        Dim resultCount As Integer = UBound(OHLCArray, 1) - CdlEveningStarLookback(penetration) + 1
         Dim outBegIdx As Integer
         Dim outNBElement As Integer
         ' Sized exactly to the result count so that the reverse below puts no unused zero slots at
         ' the front. With exactly lookback rows the size is zero and an empty array is returned;
         ' with fewer rows the negative size makes array creation throw.
-        Dim Value(lookBackPeriod - 1) As Integer
+        Dim Value(resultCount - 1) As Integer
         Dim rc As TicTacTec.TA.Library.Core.RetCode
         'START TA FUNCTION'
 
@@ -86,7 +86,7 @@ Partial Public Class TechnicalIndicatorFunctions
     ''' </summary>
     Public Shared Function HaramiCross(Data As Object)
         Dim OHLCArray As Array = TechnicalCommonMethods.OHLCDoubleData(Data)
-        Dim Open_Price() As Double = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Dim Open_Price() As Double = New Double(OHLCArray.GetUpperBound(0)) {}
         Dim High_Price() As Double
         Dim Low_Price() As Double
         Dim Close_Price() As Double
@@ -94,17 +94,17 @@ Partial Public Class TechnicalIndicatorFunctions
             Open_Price(i) = OHLCArray(i, 0)
         Next
 
-        High_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        High_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
             High_Price(i) = OHLCArray(i, 1)
         Next
 
-        Low_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Low_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
             Low_Price(i) = OHLCArray(i, 2)
         Next
 
-        Close_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Close_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
             Close_Price(i) = OHLCArray(i, 3)
         Next
@@ -116,10 +116,10 @@ Partial Public Class TechnicalIndicatorFunctions
 
         ' The result count is the rows minus the lookback, as in EveningStar. Here the lookback
         ' needs no argument.
-        Dim lookBackPeriod As Integer = UBound(OHLCArray, 1) - CdlHaramiCrossLookback() + 1
+        Dim resultCount As Integer = UBound(OHLCArray, 1) - CdlHaramiCrossLookback() + 1
         Dim outBegIdx As Integer
         Dim outNBElement As Integer
-        Dim Value(lookBackPeriod - 1) As Integer
+        Dim Value(resultCount - 1) As Integer
         Dim rc As TicTacTec.TA.Library.Core.RetCode
 
         'START TA FUNCTION'
@@ -137,7 +137,7 @@ Partial Public Class TechnicalIndicatorFunctions
     ''' </summary>
     Public Shared Function MatHold(Data As Object, _penetration As Double)
         Dim OHLCArray As Array = TechnicalCommonMethods.OHLCDoubleData(Data)
-        Dim Open_Price() As Double = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Dim Open_Price() As Double = New Double(OHLCArray.GetUpperBound(0)) {}
         Dim High_Price() As Double
         Dim Low_Price() As Double
         Dim Close_Price() As Double
@@ -145,17 +145,17 @@ Partial Public Class TechnicalIndicatorFunctions
             Open_Price(i) = OHLCArray(i, 0)
         Next
 
-        High_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        High_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
             High_Price(i) = OHLCArray(i, 1)
         Next
 
-        Low_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Low_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
             Low_Price(i) = OHLCArray(i, 2)
         Next
 
-        Close_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Close_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
             Close_Price(i) = OHLCArray(i, 3)
         Next
@@ -177,10 +177,10 @@ Partial Public Class TechnicalIndicatorFunctions
 
         ' Same result count rule as EveningStar, with the lookback taken for the penetration
         ' actually used.
-        Dim lookBackPeriod As Integer = UBound(OHLCArray, 1) - CdlMatHoldLookback(penetration) + 1
+        Dim resultCount As Integer = UBound(OHLCArray, 1) - CdlMatHoldLookback(penetration) + 1
         Dim outBegIdx As Integer
         Dim outNBElement As Integer
-        Dim Value(lookBackPeriod - 1) As Integer
+        Dim Value(resultCount - 1) As Integer
         Dim rc As TicTacTec.TA.Library.Core.RetCode
         'START TA FUNCTION'
 
@@ -197,37 +197,37 @@ Partial Public Class TechnicalIndicatorFunctions
     ''' </summary>
     Public Shared Function TRANGE(Data As Object)
         Dim OHLCArray As Array = TechnicalCommonMethods.OHLCDoubleData(Data)
-        Dim Open_Price() As Double = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
-        Dim High_Price() As Double
+        Dim High_Price() As Double = New Double(OHLCArray.GetUpperBound(0)) {}
         Dim Low_Price() As Double
+        Dim Close_Price() As Double
         For i = 0 To UBound(OHLCArray, 1)
-            Open_Price(i) = OHLCArray(i, 0)
+            High_Price(i) = OHLCArray(i, 0)
         Next
 
-        High_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Low_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
-            High_Price(i) = OHLCArray(i, 1)
+            Low_Price(i) = OHLCArray(i, 1)
         Next
 
-        Low_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Close_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
-            Low_Price(i) = OHLCArray(i, 2)
+            Close_Price(i) = OHLCArray(i, 2)
         Next
 
-        Array.Reverse(Low_Price)
-        Array.Reverse(Open_Price)
+        Array.Reverse(Close_Price)
         Array.Reverse(High_Price)
+        Array.Reverse(Low_Price)
         ' The result count follows the same rule as the pattern functions, but the buffer holds
         ' Doubles.
-        Dim lookBackPeriod As Integer = UBound(OHLCArray, 1) - TrueRangeLookback() + 1
+        Dim resultCount As Integer = UBound(OHLCArray, 1) - TrueRangeLookback() + 1
         Dim outBegIdx As Integer
         Dim outNBElement As Integer
-        Dim Value(lookBackPeriod - 1) As Double
+        Dim Value(resultCount - 1) As Double
         Dim rc As TicTacTec.TA.Library.Core.RetCode
 
         'START TA FUNCTION'
 
-        rc = TrueRange(0, UBound(OHLCArray, 1), Open_Price, High_Price, Low_Price, outBegIdx, outNBElement, Value)
+        rc = TrueRange(0, UBound(OHLCArray, 1), High_Price, Low_Price, Close_Price, outBegIdx, outNBElement, Value)
 
         'END TA FUNCTION'
         Array.Reverse(Value)
@@ -240,26 +240,26 @@ Partial Public Class TechnicalIndicatorFunctions
     ''' </summary>
     Public Shared Function NATR(Data As Object, days As Integer)
         Dim OHLCArray As Array = TechnicalCommonMethods.OHLCDoubleData(Data)
-        Dim Open_Price() As Double = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
-        Dim High_Price() As Double
+        Dim High_Price() As Double = New Double(OHLCArray.GetUpperBound(0)) {}
         Dim Low_Price() As Double
+        Dim Close_Price() As Double
         For i = 0 To UBound(OHLCArray, 1)
-            Open_Price(i) = OHLCArray(i, 0)
+            High_Price(i) = OHLCArray(i, 0)
         Next
 
-        High_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Low_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
-            High_Price(i) = OHLCArray(i, 1)
+            Low_Price(i) = OHLCArray(i, 1)
         Next
 
-        Low_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Close_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
-            Low_Price(i) = OHLCArray(i, 2)
+            Close_Price(i) = OHLCArray(i, 2)
         Next
 
-        Array.Reverse(Low_Price)
-        Array.Reverse(Open_Price)
+        Array.Reverse(Close_Price)
         Array.Reverse(High_Price)
+        Array.Reverse(Low_Price)
 
         Dim timePeriod As Integer
 
@@ -273,14 +273,14 @@ Partial Public Class TechnicalIndicatorFunctions
 
         ' Result count for the chosen period, so a longer period gives fewer results. With a
         ' lookback of 14, 100 rows give 86 values.
-        Dim lookBackPeriod As Integer = UBound(OHLCArray, 1) - NatrLookback(timePeriod) + 1
+        Dim resultCount As Integer = UBound(OHLCArray, 1) - NatrLookback(timePeriod) + 1
         Dim outBegIdx As Integer
         Dim outNBElement As Integer
-        Dim Value(lookBackPeriod - 1) As Double
+        Dim Value(resultCount - 1) As Double
         Dim rc As TicTacTec.TA.Library.Core.RetCode
         'START TA FUNCTION'
 
-        rc = TicTacTec.TA.Library.Core.Natr(0, UBound(OHLCArray, 1), Open_Price, High_Price, Low_Price, timePeriod, outBegIdx, outNBElement, Value)
+        rc = TicTacTec.TA.Library.Core.Natr(0, UBound(OHLCArray, 1), High_Price, Low_Price, Close_Price, timePeriod, outBegIdx, outNBElement, Value)
 
         'END TA FUNCTION'
         Array.Reverse(Value)
@@ -294,26 +294,26 @@ Partial Public Class TechnicalIndicatorFunctions
     ''' </summary>
     Public Shared Function ATR(Data As Object, days As Integer)
         Dim OHLCArray As Array = TechnicalCommonMethods.OHLCDoubleData(Data)
-        Dim Open_Price() As Double = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
-        Dim High_Price() As Double
+        Dim High_Price() As Double = New Double(OHLCArray.GetUpperBound(0)) {}
         Dim Low_Price() As Double
+        Dim Close_Price() As Double
         For i = 0 To UBound(OHLCArray, 1)
-            Open_Price(i) = OHLCArray(i, 0)
+            High_Price(i) = OHLCArray(i, 0)
         Next
 
-        High_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Low_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
-            High_Price(i) = OHLCArray(i, 1)
+            Low_Price(i) = OHLCArray(i, 1)
         Next
 
-        Low_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Close_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
-            Low_Price(i) = OHLCArray(i, 2)
+            Close_Price(i) = OHLCArray(i, 2)
         Next
 
-        Array.Reverse(Low_Price)
-        Array.Reverse(Open_Price)
+        Array.Reverse(Close_Price)
         Array.Reverse(High_Price)
+        Array.Reverse(Low_Price)
 
         Dim timePeriod As Integer
 
@@ -325,14 +325,14 @@ Partial Public Class TechnicalIndicatorFunctions
             timePeriod = days
         End If
 
-        Dim lookBackPeriod As Integer = UBound(OHLCArray, 1) - AtrLookback(timePeriod) + 1
+        Dim resultCount As Integer = UBound(OHLCArray, 1) - AtrLookback(timePeriod) + 1
         Dim outBegIdx As Integer
         Dim outNBElement As Integer
-        Dim Value(lookBackPeriod - 1) As Double
+        Dim Value(resultCount - 1) As Double
         Dim rc As TicTacTec.TA.Library.Core.RetCode
         'START TA FUNCTION'
 
-        rc = TicTacTec.TA.Library.Core.Atr(0, UBound(OHLCArray, 1), Open_Price, High_Price, Low_Price, timePeriod, outBegIdx, outNBElement, Value)
+        rc = TicTacTec.TA.Library.Core.Atr(0, UBound(OHLCArray, 1), High_Price, Low_Price, Close_Price, timePeriod, outBegIdx, outNBElement, Value)
 
         'END TA FUNCTION'
         Array.Reverse(Value)
@@ -345,7 +345,7 @@ Partial Public Class TechnicalIndicatorFunctions
     ''' </summary>
     Public Shared Function UpsideDownGap(Data As Object)
         Dim OHLCArray As Array = TechnicalCommonMethods.OHLCDoubleData(Data)
-        Dim Open_Price() As Double = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Dim Open_Price() As Double = New Double(OHLCArray.GetUpperBound(0)) {}
         Dim High_Price() As Double
         Dim Low_Price() As Double
         Dim Close_Price() As Double
@@ -353,17 +353,17 @@ Partial Public Class TechnicalIndicatorFunctions
             Open_Price(i) = OHLCArray(i, 0)
         Next
 
-        High_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        High_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
             High_Price(i) = OHLCArray(i, 1)
         Next
 
-        Low_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Low_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
             Low_Price(i) = OHLCArray(i, 2)
         Next
 
-        Close_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Close_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
             Close_Price(i) = OHLCArray(i, 3)
         Next
@@ -375,10 +375,10 @@ Partial Public Class TechnicalIndicatorFunctions
 
         ' The lookback is taken from CdlXSideGap3Methods, the same function called below, so the
         ' buffer matches its output count.
-        Dim lookBackPeriod As Integer = UBound(OHLCArray, 1) - CdlXSideGap3MethodsLookback() + 1
+        Dim resultCount As Integer = UBound(OHLCArray, 1) - CdlXSideGap3MethodsLookback() + 1
         Dim outBegIdx As Integer
         Dim outNBElement As Integer
-        Dim Value(lookBackPeriod - 1) As Integer
+        Dim Value(resultCount - 1) As Integer
         Dim rc As TicTacTec.TA.Library.Core.RetCode
 
         'START TA FUNCTION'
@@ -395,7 +395,7 @@ Partial Public Class TechnicalIndicatorFunctions
     ''' </summary>
     Public Shared Function UpsideGap2Crows(Data As Object)
         Dim OHLCArray As Array = TechnicalCommonMethods.OHLCDoubleData(Data)
-        Dim Open_Price() As Double = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Dim Open_Price() As Double = New Double(OHLCArray.GetUpperBound(0)) {}
         Dim High_Price() As Double
         Dim Low_Price() As Double
         Dim Close_Price() As Double
@@ -403,17 +403,17 @@ Partial Public Class TechnicalIndicatorFunctions
             Open_Price(i) = OHLCArray(i, 0)
         Next
 
-        High_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        High_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
             High_Price(i) = OHLCArray(i, 1)
         Next
 
-        Low_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Low_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
             Low_Price(i) = OHLCArray(i, 2)
         Next
 
-        Close_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Close_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
             Close_Price(i) = OHLCArray(i, 3)
         Next
@@ -423,10 +423,10 @@ Partial Public Class TechnicalIndicatorFunctions
         Array.Reverse(High_Price)
         Array.Reverse(Low_Price)
 
-        Dim lookBackPeriod As Integer = UBound(OHLCArray, 1) - CdlUpsideGap2CrowsLookback() + 1
+        Dim resultCount As Integer = UBound(OHLCArray, 1) - CdlUpsideGap2CrowsLookback() + 1
         Dim outBegIdx As Integer
         Dim outNBElement As Integer
-        Dim Value(lookBackPeriod - 1) As Integer
+        Dim Value(resultCount - 1) As Integer
         Dim rc As TicTacTec.TA.Library.Core.RetCode
 
         'START TA FUNCTION'
@@ -443,7 +443,7 @@ Partial Public Class TechnicalIndicatorFunctions
     ''' </summary>
     Public Shared Function StalledPattern(Data As Object)
         Dim OHLCArray As Array = TechnicalCommonMethods.OHLCDoubleData(Data)
-        Dim Open_Price() As Double = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Dim Open_Price() As Double = New Double(OHLCArray.GetUpperBound(0)) {}
         Dim High_Price() As Double
         Dim Low_Price() As Double
         Dim Close_Price() As Double
@@ -451,17 +451,17 @@ Partial Public Class TechnicalIndicatorFunctions
             Open_Price(i) = OHLCArray(i, 0)
         Next
 
-        High_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        High_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
             High_Price(i) = OHLCArray(i, 1)
         Next
 
-        Low_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Low_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
             Low_Price(i) = OHLCArray(i, 2)
         Next
 
-        Close_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Close_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
             Close_Price(i) = OHLCArray(i, 3)
         Next
@@ -471,10 +471,10 @@ Partial Public Class TechnicalIndicatorFunctions
         Array.Reverse(High_Price)
         Array.Reverse(Low_Price)
 
-        Dim lookBackPeriod As Integer = UBound(OHLCArray, 1) - CdlStalledPatternLookback() + 1
+        Dim resultCount As Integer = UBound(OHLCArray, 1) - CdlStalledPatternLookback() + 1
         Dim outBegIdx As Integer
         Dim outNBElement As Integer
-        Dim Value(lookBackPeriod - 1) As Integer
+        Dim Value(resultCount - 1) As Integer
         Dim rc As TicTacTec.TA.Library.Core.RetCode
 
         'START TA FUNCTION'
@@ -491,7 +491,7 @@ Partial Public Class TechnicalIndicatorFunctions
     ''' </summary>
     Public Shared Function Unique3River(Data As Object)
         Dim OHLCArray As Array = TechnicalCommonMethods.OHLCDoubleData(Data)
-        Dim Open_Price() As Double = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Dim Open_Price() As Double = New Double(OHLCArray.GetUpperBound(0)) {}
         Dim High_Price() As Double
         Dim Low_Price() As Double
         Dim Close_Price() As Double
@@ -499,17 +499,17 @@ Partial Public Class TechnicalIndicatorFunctions
             Open_Price(i) = OHLCArray(i, 0)
         Next
 
-        High_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        High_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
             High_Price(i) = OHLCArray(i, 1)
         Next
 
-        Low_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Low_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
             Low_Price(i) = OHLCArray(i, 2)
         Next
 
-        Close_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Close_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
             Close_Price(i) = OHLCArray(i, 3)
         Next
@@ -519,10 +519,10 @@ Partial Public Class TechnicalIndicatorFunctions
         Array.Reverse(High_Price)
         Array.Reverse(Low_Price)
 
-        Dim lookBackPeriod As Integer = UBound(OHLCArray, 1) - CdlUnique3RiverLookback() + 1
+        Dim resultCount As Integer = UBound(OHLCArray, 1) - CdlUnique3RiverLookback() + 1
         Dim outBegIdx As Integer
         Dim outNBElement As Integer
-        Dim Value(lookBackPeriod - 1) As Integer
+        Dim Value(resultCount - 1) As Integer
         Dim rc As TicTacTec.TA.Library.Core.RetCode
 
         'START TA FUNCTION'
@@ -539,7 +539,7 @@ Partial Public Class TechnicalIndicatorFunctions
     ''' </summary>
     Public Shared Function Tristar(Data As Object)
         Dim OHLCArray As Array = TechnicalCommonMethods.OHLCDoubleData(Data)
-        Dim Open_Price() As Double = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Dim Open_Price() As Double = New Double(OHLCArray.GetUpperBound(0)) {}
         Dim High_Price() As Double
         Dim Low_Price() As Double
         Dim Close_Price() As Double
@@ -547,17 +547,17 @@ Partial Public Class TechnicalIndicatorFunctions
             Open_Price(i) = OHLCArray(i, 0)
         Next
 
-        High_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        High_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
             High_Price(i) = OHLCArray(i, 1)
         Next
 
-        Low_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Low_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
             Low_Price(i) = OHLCArray(i, 2)
         Next
 
-        Close_Price = New Double((OHLCArray.GetUpperBound(0)) + 1 - 1) {}
+        Close_Price = New Double(OHLCArray.GetUpperBound(0)) {}
         For i = 0 To UBound(OHLCArray, 1)
             Close_Price(i) = OHLCArray(i, 3)
         Next
@@ -567,10 +567,10 @@ Partial Public Class TechnicalIndicatorFunctions
         Array.Reverse(High_Price)
         Array.Reverse(Low_Price)
 
-        Dim lookBackPeriod As Integer = UBound(OHLCArray, 1) - CdlTristarLookback() + 1
+        Dim resultCount As Integer = UBound(OHLCArray, 1) - CdlTristarLookback() + 1
         Dim outBegIdx As Integer
         Dim outNBElement As Integer
-        Dim Value(lookBackPeriod - 1) As Integer
+        Dim Value(resultCount - 1) As Integer
         Dim rc As TicTacTec.TA.Library.Core.RetCode
 
         'START TA FUNCTION'
