@@ -61,7 +61,7 @@ Partial Public Class TechnicalIndicatorFunctions
         ' is the count TA-Lib writes when it scans the whole range. For example, 10 rows give
         ' UBound 9, and with a lookback of 2 the bound is 7, so there are 8 signals, one for each
         ' bar that has 2 older bars before it.
-        Dim OutPut(CInt(UBound(OHLCData, 1) - Core.CdlPiercingLookback)) As Integer
+        Dim OutPut(UBound(OHLCData, 1) - Core.CdlPiercingLookback) As Integer
         ' Both are written by the call below: outBeg is the index of the first bar that gets a
         ' signal and outNb is how many signals were written.
         Dim outBeg As Integer = -10
@@ -115,7 +115,7 @@ Partial Public Class TechnicalIndicatorFunctions
 
         Dim retCode As Core.RetCode
 
-        Dim OutPut(CInt(UBound(OHLCData, 1) - Core.CdlOnNeckLookback)) As Integer
+        Dim OutPut(UBound(OHLCData, 1) - Core.CdlOnNeckLookback) As Integer
         Dim outBeg As Integer = -10
         Dim outNb As Integer = -10
 
@@ -174,7 +174,7 @@ Partial Public Class TechnicalIndicatorFunctions
 
         ' The lookback is taken with the same penetration that the pattern call below receives.
         ' That way the size of OutPut and the number of signals written come from one value.
-        Dim OutPut(CInt(UBound(OHLCData, 1) - Core.CdlMorningStarLookback(penetration))) As Integer
+        Dim OutPut(UBound(OHLCData, 1) - Core.CdlMorningStarLookback(penetration)) As Integer
         Dim outBeg As Integer = -10
         Dim outNb As Integer = -10
 
@@ -233,7 +233,7 @@ Partial Public Class TechnicalIndicatorFunctions
 
         ' This is sized with the same penetration that the call below receives, so the two must
         ' stay in step.
-        Dim OutPut(CInt(UBound(OHLCData, 1) - Core.CdlMorningDojiStarLookback(penetration))) As Integer
+        Dim OutPut(UBound(OHLCData, 1) - Core.CdlMorningDojiStarLookback(penetration)) As Integer
         Dim outBeg As Integer = -10
         Dim outNb As Integer = -10
 
@@ -280,7 +280,7 @@ Partial Public Class TechnicalIndicatorFunctions
 
         Dim retCode As Core.RetCode
 
-        Dim OutPut(CInt(UBound(OHLCData, 1) - Core.CdlMatchingLowLookback)) As Integer
+        Dim OutPut(UBound(OHLCData, 1) - Core.CdlMatchingLowLookback) As Integer
         Dim outBeg As Integer = -10
         Dim outNb As Integer = -10
 
@@ -328,7 +328,7 @@ Partial Public Class TechnicalIndicatorFunctions
 
         Dim retCode As Core.RetCode
 
-        Dim OutPut(CInt(UBound(OHLCData, 1) - Core.CdlLongLineLookback)) As Integer
+        Dim OutPut(UBound(OHLCData, 1) - Core.CdlLongLineLookback) As Integer
         Dim outBeg As Integer = -10
         Dim outNb As Integer = -10
 
@@ -375,7 +375,7 @@ Partial Public Class TechnicalIndicatorFunctions
 
         Dim retCode As Core.RetCode
 
-        Dim OutPut(CInt(UBound(OHLCData, 1) - Core.CdlLongLeggedDojiLookback)) As Integer
+        Dim OutPut(UBound(OHLCData, 1) - Core.CdlLongLeggedDojiLookback) As Integer
         Dim outBeg As Integer = -10
         Dim outNb As Integer = -10
 
@@ -422,7 +422,7 @@ Partial Public Class TechnicalIndicatorFunctions
 
         Dim retCode As Core.RetCode
 
-        Dim OutPut(CInt(UBound(OHLCData, 1) - Core.CdlLadderBottomLookback)) As Integer
+        Dim OutPut(UBound(OHLCData, 1) - Core.CdlLadderBottomLookback) As Integer
         Dim outBeg As Integer = -10
         Dim outNb As Integer = -10
 
@@ -469,7 +469,7 @@ Partial Public Class TechnicalIndicatorFunctions
 
         Dim retCode As Core.RetCode
 
-        Dim OutPut(CInt(UBound(OHLCData, 1) - Core.CdlKickingLookback)) As Integer
+        Dim OutPut(UBound(OHLCData, 1) - Core.CdlKickingLookback) As Integer
         Dim outBeg As Integer = -10
         Dim outNb As Integer = -10
 
@@ -516,7 +516,7 @@ Partial Public Class TechnicalIndicatorFunctions
 
         Dim retCode As Core.RetCode
 
-        Dim OutPut(CInt(UBound(OHLCData, 1) - Core.CdlKickingByLengthLookback)) As Integer
+        Dim OutPut(UBound(OHLCData, 1) - Core.CdlKickingByLengthLookback) As Integer
         Dim outBeg As Integer = -10
         Dim outNb As Integer = -10
 
