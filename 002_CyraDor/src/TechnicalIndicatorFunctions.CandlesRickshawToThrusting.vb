@@ -60,17 +60,17 @@ Partial Public Class TechnicalIndicatorFunctions
 
         Dim startIdx As Integer
         Dim endIdx As Integer
-        Dim startValue As Integer
-        Dim endValue As Integer
+        Dim outBegIdx As Integer
+        Dim outNBElement As Integer
 
         startIdx = 0
         ' The last row is included so the newest bar is scored.
         endIdx = UBound(Quote)
 
-        ' startValue receives the index of the first scored bar (the lookback here) and endValue
+        ' outBegIdx receives the index of the first scored bar (the lookback here) and outNBElement
         ' the number of entries written. Each entry is 0 where no pattern ends on that bar and
         ' nonzero, typically plus or minus 100, where one does.
-        retCode = Core.CdlThrusting(startIdx, endIdx, arrO, arrH, arrL, arrC, startValue, endValue, outInteger)
+        retCode = Core.CdlThrusting(startIdx, endIdx, arrO, arrH, arrL, arrC, outBegIdx, outNBElement, outInteger)
 
         ' Back to newest first. The skipped bars are the oldest ones, so index 0 still matches the
         ' newest input row.
@@ -128,13 +128,13 @@ Partial Public Class TechnicalIndicatorFunctions
 
         Dim startIdx As Integer
         Dim endIdx As Integer
-        Dim startValue As Integer
-        Dim endValue As Integer
+        Dim outBegIdx As Integer
+        Dim outNBElement As Integer
 
         startIdx = 0
         endIdx = UBound(Quote)
 
-        retCode = Core.CdlTasukiGap(startIdx, endIdx, arrO, arrH, arrL, arrC, startValue, endValue, outInteger)
+        retCode = Core.CdlTasukiGap(startIdx, endIdx, arrO, arrH, arrL, arrC, outBegIdx, outNBElement, outInteger)
 
         ' Undoes the input reversal so signals run newest first, in line with the rows.
         Array.Reverse(outInteger)
@@ -190,13 +190,13 @@ Partial Public Class TechnicalIndicatorFunctions
 
         Dim startIdx As Integer
         Dim endIdx As Integer
-        Dim startValue As Integer
-        Dim endValue As Integer
+        Dim outBegIdx As Integer
+        Dim outNBElement As Integer
 
         startIdx = 0
         endIdx = UBound(Quote)
 
-        retCode = Core.CdlTakuri(startIdx, endIdx, arrO, arrH, arrL, arrC, startValue, endValue, outInteger)
+        retCode = Core.CdlTakuri(startIdx, endIdx, arrO, arrH, arrL, arrC, outBegIdx, outNBElement, outInteger)
 
         ' Restores newest-first order to match the input rows.
         Array.Reverse(outInteger)
@@ -252,13 +252,13 @@ Partial Public Class TechnicalIndicatorFunctions
 
         Dim startIdx As Integer
         Dim endIdx As Integer
-        Dim startValue As Integer
-        Dim endValue As Integer
+        Dim outBegIdx As Integer
+        Dim outNBElement As Integer
 
         startIdx = 0
         endIdx = UBound(Quote)
 
-        retCode = Core.CdlSpinningTop(startIdx, endIdx, arrO, arrH, arrL, arrC, startValue, endValue, outInteger)
+        retCode = Core.CdlSpinningTop(startIdx, endIdx, arrO, arrH, arrL, arrC, outBegIdx, outNBElement, outInteger)
 
         ' Restores newest-first order to match the input rows.
         Array.Reverse(outInteger)
@@ -315,13 +315,13 @@ Partial Public Class TechnicalIndicatorFunctions
 
         Dim startIdx As Integer
         Dim endIdx As Integer
-        Dim startValue As Integer
-        Dim endValue As Integer
+        Dim outBegIdx As Integer
+        Dim outNBElement As Integer
 
         startIdx = 0
         endIdx = UBound(Quote)
 
-        retCode = Core.CdlStickSandwhich(startIdx, endIdx, arrO, arrH, arrL, arrC, startValue, endValue, outInteger)
+        retCode = Core.CdlStickSandwhich(startIdx, endIdx, arrO, arrH, arrL, arrC, outBegIdx, outNBElement, outInteger)
 
         ' Restores newest-first order to match the input rows.
         Array.Reverse(outInteger)
@@ -378,13 +378,13 @@ Partial Public Class TechnicalIndicatorFunctions
 
         Dim startIdx As Integer
         Dim endIdx As Integer
-        Dim startValue As Integer
-        Dim endValue As Integer
+        Dim outBegIdx As Integer
+        Dim outNBElement As Integer
 
         startIdx = 0
         endIdx = UBound(Quote)
 
-        retCode = Core.CdlShortLine(startIdx, endIdx, arrO, arrH, arrL, arrC, startValue, endValue, outInteger)
+        retCode = Core.CdlShortLine(startIdx, endIdx, arrO, arrH, arrL, arrC, outBegIdx, outNBElement, outInteger)
 
         ' Restores newest-first order to match the input rows.
         Array.Reverse(outInteger)
@@ -441,13 +441,13 @@ Partial Public Class TechnicalIndicatorFunctions
 
         Dim startIdx As Integer
         Dim endIdx As Integer
-        Dim startValue As Integer
-        Dim endValue As Integer
+        Dim outBegIdx As Integer
+        Dim outNBElement As Integer
 
         startIdx = 0
         endIdx = UBound(Quote)
 
-        retCode = Core.CdlShootingStar(startIdx, endIdx, arrO, arrH, arrL, arrC, startValue, endValue, outInteger)
+        retCode = Core.CdlShootingStar(startIdx, endIdx, arrO, arrH, arrL, arrC, outBegIdx, outNBElement, outInteger)
 
         ' Restores newest-first order to match the input rows.
         Array.Reverse(outInteger)
@@ -504,13 +504,13 @@ Partial Public Class TechnicalIndicatorFunctions
 
         Dim startIdx As Integer
         Dim endIdx As Integer
-        Dim startValue As Integer
-        Dim endValue As Integer
+        Dim outBegIdx As Integer
+        Dim outNBElement As Integer
 
         startIdx = 0
         endIdx = UBound(Quote)
 
-        retCode = Core.CdlSeperatingLines(startIdx, endIdx, arrO, arrH, arrL, arrC, startValue, endValue, outInteger)
+        retCode = Core.CdlSeperatingLines(startIdx, endIdx, arrO, arrH, arrL, arrC, outBegIdx, outNBElement, outInteger)
 
         ' Restores newest-first order to match the input rows.
         Array.Reverse(outInteger)
@@ -567,13 +567,13 @@ Partial Public Class TechnicalIndicatorFunctions
 
         Dim startIdx As Integer
         Dim endIdx As Integer
-        Dim startValue As Integer
-        Dim endValue As Integer
+        Dim outBegIdx As Integer
+        Dim outNBElement As Integer
 
         startIdx = 0
         endIdx = UBound(Quote)
 
-        retCode = Core.CdlRiseFall3Methods(startIdx, endIdx, arrO, arrH, arrL, arrC, startValue, endValue, outInteger)
+        retCode = Core.CdlRiseFall3Methods(startIdx, endIdx, arrO, arrH, arrL, arrC, outBegIdx, outNBElement, outInteger)
 
         ' Restores newest-first order to match the input rows.
         Array.Reverse(outInteger)
@@ -630,13 +630,13 @@ Partial Public Class TechnicalIndicatorFunctions
 
         Dim startIdx As Integer
         Dim endIdx As Integer
-        Dim startValue As Integer
-        Dim endValue As Integer
+        Dim outBegIdx As Integer
+        Dim outNBElement As Integer
 
         startIdx = 0
         endIdx = UBound(Quote)
 
-        retCode = Core.CdlRickshawMan(startIdx, endIdx, arrO, arrH, arrL, arrC, startValue, endValue, outInteger)
+        retCode = Core.CdlRickshawMan(startIdx, endIdx, arrO, arrH, arrL, arrC, outBegIdx, outNBElement, outInteger)
 
         ' Restores newest-first order to match the input rows.
         Array.Reverse(outInteger)
