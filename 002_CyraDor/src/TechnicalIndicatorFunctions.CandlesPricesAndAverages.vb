@@ -85,21 +85,21 @@ Partial Public Class TechnicalIndicatorFunctions
         Array.Reverse(inOpen)
         Array.Reverse(inHigh)
         Array.Reverse(inLow)
-        Dim _DefaultReview As Double = Nothing
+        Dim penetration As Double = Nothing
 
         ' When default values are on, the caller's penetration is ignored and 0.3 is used.
         If My.Settings.UseDefaultValuesforTech Then
-            _DefaultReview = 0.3
+            penetration = 0.3
         Else
-            _DefaultReview = _penetration
+            penetration = _penetration
         End If
 
         Dim outBegIdx As Integer
         Dim outNBElement As Integer
         ' The lookback is asked with the same penetration as the pattern call, so the buffer size
         ' matches the output count.
-        Dim outInteger As Integer() = New Integer(UBound(inArray) - Core.CdlEveningDojiStarLookback(_DefaultReview)) {}
-        Dim retCode As Core.RetCode = Core.CdlEveningDojiStar(0, UBound(inArray), inOpen, inHigh, inLow, inClose, _DefaultReview, _
+        Dim outInteger As Integer() = New Integer(UBound(inArray) - Core.CdlEveningDojiStarLookback(penetration)) {}
+        Dim retCode As Core.RetCode = Core.CdlEveningDojiStar(0, UBound(inArray), inOpen, inHigh, inLow, inClose, penetration, _
             outBegIdx, outNBElement, outInteger)
         Array.Reverse(outInteger)
         Return outInteger
@@ -347,21 +347,21 @@ Partial Public Class TechnicalIndicatorFunctions
         End If
 
         Array.Reverse(dblArray)
-        Dim DefaultReview As Integer = Nothing
+        Dim period As Integer = Nothing
 
         ' When default values are on, Days is ignored and 14 is used.
         If My.Settings.UseDefaultValuesforTech Then
-            DefaultReview = 14
+            period = 14
         Else
-            DefaultReview = Days
+            period = Days
         End If
 
         Dim outBegIdx As Integer
         Dim outNBElement As Integer
         ' The SMA lookback is period − 1. For example, 20 rows with period 14 give 20 − 13 = 7
         ' averages. Newest first, the first one covers the 14 newest rows.
-        Dim outDoubleArray As Double() = New Double(UBound(CType(parsedData, Array)) - Core.SmaLookback(DefaultReview)) {}
-        Dim retCode As Core.RetCode = Core.Sma(0, UBound(CType(parsedData, Array)), dblArray, DefaultReview, outBegIdx, outNBElement, _
+        Dim outDoubleArray As Double() = New Double(UBound(CType(parsedData, Array)) - Core.SmaLookback(period)) {}
+        Dim retCode As Core.RetCode = Core.Sma(0, UBound(CType(parsedData, Array)), dblArray, period, outBegIdx, outNBElement, _
             outDoubleArray)
         Array.Reverse(outDoubleArray)
         Return outDoubleArray
@@ -380,19 +380,19 @@ Partial Public Class TechnicalIndicatorFunctions
         Next
 
         Array.Reverse(inClose)
-        Dim DefaultReview As Integer = Nothing
+        Dim period As Integer = Nothing
 
         If My.Settings.UseDefaultValuesforTech Then
-            DefaultReview = 14
+            period = 14
         Else
-            DefaultReview = Days
+            period = Days
         End If
 
         Dim outNBElement As Integer
         Dim outBegIdx As Integer
         ' A CMO lookback of period bars means the oldest values get no result.
-        Dim outDoubleArray As Double() = New Double(UBound(inArray) - Core.CmoLookback(DefaultReview)) {}
-        Dim retCode As Core.RetCode = Core.Cmo(0, UBound(inArray), inClose, DefaultReview, outBegIdx, outNBElement, outDoubleArray)
+        Dim outDoubleArray As Double() = New Double(UBound(inArray) - Core.CmoLookback(period)) {}
+        Dim retCode As Core.RetCode = Core.Cmo(0, UBound(inArray), inClose, period, outBegIdx, outNBElement, outDoubleArray)
         Array.Reverse(outDoubleArray)
         Return outDoubleArray
     End Function
@@ -410,20 +410,20 @@ Partial Public Class TechnicalIndicatorFunctions
         Next
 
         Array.Reverse(inClose)
-        Dim DefaultReview As Integer = Nothing
+        Dim period As Integer = Nothing
 
         If My.Settings.UseDefaultValuesforTech Then
-            DefaultReview = 10
+            period = 10
         Else
-            DefaultReview = Days
+            period = Days
         End If
 
         Dim outNBElement As Integer
         Dim outBegIdx As Integer
         ' The RocR lookback is the period itself. For example, 20 rows with the default 10 give 10
         ' ratios.
-        Dim outDoubleArray As Double() = New Double(UBound(inArray) - Core.RocRLookback(DefaultReview)) {}
-        Dim retCode As Core.RetCode = Core.RocR(0, UBound(inArray), inClose, DefaultReview, outBegIdx, outNBElement, outDoubleArray)
+        Dim outDoubleArray As Double() = New Double(UBound(inArray) - Core.RocRLookback(period)) {}
+        Dim retCode As Core.RetCode = Core.RocR(0, UBound(inArray), inClose, period, outBegIdx, outNBElement, outDoubleArray)
         Array.Reverse(outDoubleArray)
         Return outDoubleArray
     End Function
@@ -450,18 +450,18 @@ Partial Public Class TechnicalIndicatorFunctions
         End If
 
         Array.Reverse(inData)
-        Dim DefaultReview As Integer = Nothing
+        Dim period As Integer = Nothing
 
         If My.Settings.UseDefaultValuesforTech Then
-            DefaultReview = 30
+            period = 30
         Else
-            DefaultReview = Days
+            period = Days
         End If
 
         Dim outBegIdx As Integer
         Dim outNBElement As Integer
-        Dim outData As Double() = New Double(UBound(inData) - Core.EmaLookback(DefaultReview)) {}
-        Dim retCode As Core.RetCode = Core.Ema(0, UBound(inData), inData, DefaultReview, outBegIdx, outNBElement, outData)
+        Dim outData As Double() = New Double(UBound(inData) - Core.EmaLookback(period)) {}
+        Dim retCode As Core.RetCode = Core.Ema(0, UBound(inData), inData, period, outBegIdx, outNBElement, outData)
         Array.Reverse(outData)
         Return outData
     End Function
