@@ -333,16 +333,15 @@ Partial Public Class TechnicalIndicatorFunctions
     ''' 0) are resolved at run time.
     ''' </summary>
     Public Shared Function SMA(Data As Object, Days As Integer) As Object
-        Dim parsedData As Object = Data
-        Dim dblArray As Double() = New Double(parsedData.GetUpperBound(0)) {}
+        Dim dblArray As Double() = New Double(Data.GetUpperBound(0)) {}
 
         ' A Double() is copied whole. Any other array is read element by element from column 0.
-        If TypeOf parsedData Is Double() Then
-            System.Array.Copy(CType(parsedData, Array), dblArray, CType(parsedData, Array).Length)
+        If TypeOf Data Is Double() Then
+            System.Array.Copy(CType(Data, Array), dblArray, CType(Data, Array).Length)
         Else
 
-            For i As Integer = 0 To UBound(CType(parsedData, Array))
-                dblArray(i) = parsedData(i, 0)
+            For i As Integer = 0 To UBound(CType(Data, Array))
+                dblArray(i) = Data(i, 0)
             Next
         End If
 
@@ -360,8 +359,8 @@ Partial Public Class TechnicalIndicatorFunctions
         Dim outNBElement As Integer
         ' The SMA lookback is period − 1. For example, 20 rows with period 14 give 20 − 13 = 7
         ' averages. Newest first, the first one covers the 14 newest rows.
-        Dim outDoubleArray As Double() = New Double(UBound(CType(parsedData, Array)) - Core.SmaLookback(period)) {}
-        Dim retCode As Core.RetCode = Core.Sma(0, UBound(CType(parsedData, Array)), dblArray, period, outBegIdx, outNBElement, _
+        Dim outDoubleArray As Double() = New Double(UBound(CType(Data, Array)) - Core.SmaLookback(period)) {}
+        Dim retCode As Core.RetCode = Core.Sma(0, UBound(CType(Data, Array)), dblArray, period, outBegIdx, outNBElement, _
             outDoubleArray)
         Array.Reverse(outDoubleArray)
         Return outDoubleArray
