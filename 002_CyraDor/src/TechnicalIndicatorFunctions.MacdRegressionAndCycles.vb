@@ -341,7 +341,6 @@ Partial Public Class TechnicalIndicatorFunctions
         ' The data stays newest first here, so each return is measured against the next older
         ' price. For example, 110 followed by 100 gives (110 - 100) / 100 = 0.10.
         For i As Integer = 0 To UBound(doubleData1) - 1
-            close(i) = doubleData1(i, 0)
             close(i) = ((doubleData1(i, 0) - doubleData1(i + 1, 0))) / doubleData1(i + 1, 0)
         Next
 
@@ -349,7 +348,6 @@ Partial Public Class TechnicalIndicatorFunctions
         Dim close2(doubleData2.GetUpperBound(0) - 1) As Double
 
         For i As Integer = 0 To UBound(doubleData2) - 1
-            close2(i) = doubleData2(i, 0)
             close2(i) = ((doubleData2(i, 0) - doubleData2(i + 1, 0))) / doubleData2(i + 1, 0)
         Next
 
@@ -360,9 +358,7 @@ Partial Public Class TechnicalIndicatorFunctions
             Dim covar As Double = AddinModule.CurrentInstance.ExcelApp.WorksheetFunction.Covar(close, close2)
             ' A zero variance does not throw here. Floating-point division gives infinity or NaN,
             ' and the Catch never sees it.
-            Dim beata As Double = covar / varC
-
-            Return beata
+            Return covar / varC
         Catch ex As Exception
             Return "NA"
         End Try
