@@ -336,26 +336,26 @@ Partial Public Class TechnicalIndicatorFunctions
     ''' </summary>
     Public Shared Function Beta(ByVal data As Object, ByVal data2 As Object, ByVal days As Integer) As Object
         Dim doubleData1 As Array = TechnicalCommonMethods.AnySeriesDoubleData(data)
-        Dim close(doubleData1.GetUpperBound(0) - 1) As Double
+        Dim returns(doubleData1.GetUpperBound(0) - 1) As Double
 
         ' The data stays newest first here, so each return is measured against the next older
         ' price. For example, 110 followed by 100 gives (110 - 100) / 100 = 0.10.
         For i As Integer = 0 To UBound(doubleData1) - 1
-            close(i) = ((doubleData1(i, 0) - doubleData1(i + 1, 0))) / doubleData1(i + 1, 0)
+            returns(i) = ((doubleData1(i, 0) - doubleData1(i + 1, 0))) / doubleData1(i + 1, 0)
         Next
 
         Dim doubleData2 As Array = TechnicalCommonMethods.AnySeriesDoubleData(data2)
-        Dim close2(doubleData2.GetUpperBound(0) - 1) As Double
+        Dim returns2(doubleData2.GetUpperBound(0) - 1) As Double
 
         For i As Integer = 0 To UBound(doubleData2) - 1
-            close2(i) = ((doubleData2(i, 0) - doubleData2(i + 1, 0))) / doubleData2(i + 1, 0)
+            returns2(i) = ((doubleData2(i, 0) - doubleData2(i + 1, 0))) / doubleData2(i + 1, 0)
         Next
 
         ' Any exception from the Excel worksheet calls becomes the text "NA" instead of an error,
         ' including when Excel rejects the arrays.
         Try
-            Dim varC As Double = AddinModule.CurrentInstance.ExcelApp.WorksheetFunction.VarP(close2)
-            Dim covar As Double = AddinModule.CurrentInstance.ExcelApp.WorksheetFunction.Covar(close, close2)
+            Dim varC As Double = AddinModule.CurrentInstance.ExcelApp.WorksheetFunction.VarP(returns2)
+            Dim covar As Double = AddinModule.CurrentInstance.ExcelApp.WorksheetFunction.Covar(returns, returns2)
             ' A zero variance does not throw here. Floating-point division gives infinity or NaN,
             ' and the Catch never sees it.
             Return covar / varC
