@@ -89,15 +89,15 @@ Partial Public Class TechnicalIndicatorFunctions
         Next
         Array.Reverse(close)
 
-        ' Type 0 selects TA-Lib's simple moving average, so the defaults use simple averages for
-        ' all three lines.
+        ' MAType.Sma is TA-Lib's simple moving average, so the defaults use simple averages
+        ' for all three lines.
         If My.Settings.UseDefaultValuesforTech = True Then
             FastPeriod = 12
-            FastPeriodMAType = 0
+            FastPeriodMAType = Core.MAType.Sma
             SlowPeriod = 26
-            SlowPeriodMAType = 0
+            SlowPeriodMAType = Core.MAType.Sma
             SignalPeriod = 9
-            SignalPeriodMAType = 0
+            SignalPeriodMAType = Core.MAType.Sma
         Else
             FastPeriod = FastPeriod
             FastPeriodMAType = FastPeriodMAType
