@@ -68,12 +68,12 @@ Public Class quotestrtd
         ' Gather Input Parameters
         Dim symbol As String = adxTopic.String02.ToUpper()
         Dim metric As String = adxTopic.String03.ToUpper()
-        ' A fourth argument that is not numeric leaves update as Nothing, so no data is
+        ' A fourth argument that is not numeric leaves sellerCode as Nothing, so no data is
         ' fetched below.
-        Dim update As Integer? = If(IsNumeric(adxTopic.String04), adxTopic.String04, Nothing)
+        Dim sellerCode As Integer? = If(IsNumeric(adxTopic.String04), adxTopic.String04, Nothing)
         Dim result As Object
 
-        If update = 1 Then
+        If sellerCode = DataSellerCode.QuoteMedia Then
             ' Gather Output Data
             result = GetQuoteMediaData(symbol, metric)
         End If
@@ -148,15 +148,15 @@ Public Class quotestrtd
         Dim adxTopic As ADXRTDTopic = TryCast(sender, ADXRTDTopic)
 
         ' Gather Input Parameters
-        Dim timeframe As String = adxTopic.String02.ToUpper()
-        Dim symbol As String = adxTopic.String03.ToUpper()
+        Dim symbol As String = adxTopic.String02.ToUpper()
+        Dim indicatorCode As String = adxTopic.String03.ToUpper()
         Dim period As String = adxTopic.String04.ToUpper()
 
         ' A period that is not numeric makes CInt throw; the message box shows the error and
         ' the cell gets "check".
         Try
             ' Gather Output Data
-            Dim result As Object = genericitems.IndicatorValue(timeframe, symbol, CInt(period))
+            Dim result As Object = genericitems.IndicatorValue(symbol, indicatorCode, CInt(period))
 
             ' Return Output
             If IsNumeric(result) Then
