@@ -71,22 +71,22 @@ Public Class XLLBrokersAdditionalModule
         End Property
 
         ''' <summary>
-        ''' Central path for every quote function. arg1 is the symbol, lowercased for both the RTD
-        ''' topic and the cache key. arg2 is the field name, sent as the second RTD topic and used
-        ''' as the cache field. cateGoryType is handed only to DoFormatTicksQS. arg3 is the key for
-        ''' the web fallback: when it is empty the fallback returns "NA". server is passed through
+        ''' Central path for every quote function. symbol is lowercased for both the RTD topic and
+        ''' the cache key. fieldName is sent as the second RTD topic and used as the cache field.
+        ''' categoryType is handed only to DoFormatTicksQS. fallbackKey is the key for the web
+        ''' fallback: when it is empty the fallback returns "NA". server is passed through
         ''' to RTD, and formatResult gates both the formatting and the re-arming of the usage
         ''' report. Failures come back as text strings, never as Excel error values, and no
         ''' exception escapes.
         ''' </summary>
-        Private Shared Function CallRtdServerQs(ByVal progId As String, ByVal arg1 As Object, arg2 As String, Optional cateGoryType As String = "", Optional arg3 As String = "", Optional server As String = "", Optional formatResult As Boolean = True) As Object
+        Private Shared Function CallRtdServerQs(ByVal progId As String, ByVal symbol As Object, fieldName As String, Optional categoryType As String = "", Optional fallbackKey As String = "", Optional server As String = "", Optional formatResult As Boolean = True) As Object
 
             Try
                 ' With streaming disabled, only the cache is read: neither RTD nor the web service
                 ' is contacted. A missing or empty entry yields an empty string.
                 If Not XLLModule.IsStreamingEnabled Then
                     ' return cachedValue
-                    Dim value As String = XLLModule.XLLContainer.GetStreamCachedValue(arg1.ToString.ToLower(), arg2)
+                    Dim value As String = XLLModule.XLLContainer.GetStreamCachedValue(symbol.ToString.ToLower(), fieldName)
                     ' Nothing is normalised to an empty string, so the cell shows blank rather
                     ' than an error.
                     If value Is Nothing OrElse value = "" Then
@@ -95,7 +95,7 @@ Public Class XLLBrokersAdditionalModule
                     ' Cell formatting is applied only when PublicVars.ExcelVersion is above 14.
                     ' The same gate is used in the RTD branch, so both branches format alike.
                     If PublicVars.ExcelVersion > 14 Then
-                        Call DoFormatTicksQS(XLLModule.XLLContainer.GetCallerAddress, value, cateGoryType)
+                        Call DoFormatTicksQS(XLLModule.XLLContainer.GetCallerAddress, value, categoryType)
                     End If
                     Return value
                 Else
@@ -118,21 +118,21 @@ Public Class XLLBrokersAdditionalModule
                         If runtimeCheck Then
 
                             Dim wsFunction As WorksheetFunction = AddinModule.CurrentInstance.ExcelApp.WorksheetFunction
-                            Dim str As Object = Nothing
+                            Dim result As Object = Nothing
                             Try
                                 ' Topics go in the order symbol, then field. The symbol is
                                 ' lowercased here and in the cache write below, so the
                                 ' streaming-disabled branch can find the entry under the same key.
-                                str = wsFunction.RTD(progId, server, arg1.ToString.ToLower(), arg2)
+                                result = wsFunction.RTD(progId, server, symbol.ToString.ToLower(), fieldName)
 
                                 ' The cache is written before formatting, so the value survives
                                 ' even if formatting fails. CType converts a non-string RTD result
                                 ' to text before storing it.
-                                XLLModule.XLLContainer.AddOrUpdateStreamData(arg1.ToString.ToLower(), arg2, CType(str, String))
+                                XLLModule.XLLContainer.AddOrUpdateStreamData(symbol.ToString.ToLower(), fieldName, CType(result, String))
                                 If formatResult Then
                                     ' Same version gate as the cache-only branch.
                                     If PublicVars.ExcelVersion > 14 Then
-                                        Call DoFormatTicksQS(XLLModule.XLLContainer.GetCallerAddress, str, cateGoryType)
+                                        Call DoFormatTicksQS(XLLModule.XLLContainer.GetCallerAddress, result, categoryType)
                                     End If
                                     ' A formatted RTD success re-arms the usage report for the
                                     ' next switch to the fallback.
@@ -144,16 +144,16 @@ Public Class XLLBrokersAdditionalModule
                                 ' least one of the stored user name or password is non-empty.
                                 ' Otherwise control reaches the fixed message below.
                                 If AddinModule.CheckSettingPage = True Then
-                                    Dim checkboxApplicationOPtionsRead As New ApplicationOptions()
-                                    If checkboxApplicationOPtionsRead.QuoteMediaUser <> "" OrElse checkboxApplicationOPtionsRead.QuoteMediaPassword <> "" Then
-                                        ' Functions that pass no arg3 have no fallback key, so
+                                    Dim options As New ApplicationOptions()
+                                    If options.QuoteMediaUser <> "" OrElse options.QuoteMediaPassword <> "" Then
+                                        ' Functions that pass no fallback key have none here, so
                                         ' here they return "NA" rather than the connection
                                         ' message.
-                                        If Not String.IsNullOrEmpty(arg3) Then
+                                        If Not String.IsNullOrEmpty(fallbackKey) Then
                                             ' The argument order is key, then symbol, the reverse
                                             ' of the RTD topics.
-                                            str = PublicVars.QuoteMedia.RequestStreamValue(arg3, CStr(arg1))
-                                            XLLModule.XLLContainer.AddOrUpdateStreamData(arg1.ToString.ToLower(), arg2, CType(str, String))
+                                            result = PublicVars.QuoteMedia.RequestStreamValue(fallbackKey, CStr(symbol))
+                                            XLLModule.XLLContainer.AddOrUpdateStreamData(symbol.ToString.ToLower(), fieldName, CType(result, String))
 
                                             If checkDesktopAppWork Then
 
@@ -162,7 +162,7 @@ Public Class XLLBrokersAdditionalModule
                                                 ' The user name passes through Compresstring before
                                                 ' it becomes part of the URL path. The machine code
                                                 ' goes in the query string.
-                                                Dim api_key = AddinModule.Compresstring(checkboxApplicationOPtionsRead.QuoteMediaUser)
+                                                Dim api_key = AddinModule.Compresstring(options.QuoteMediaUser)
                                                 Dim url As String = mainurlforapisetting & "qsConnectUsageUpdate/" & api_key & "?mc=" & machinecode
 
 
@@ -195,15 +195,15 @@ Public Class XLLBrokersAdditionalModule
                                         Return "Cannot connect to the QS RTD server."
                                     End If
                                 Else
-                                    str = "Cannot connect to the QS RTD server."
+                                    result = "Cannot connect to the QS RTD server."
                                 End If
                             Finally
                                 ' Releases the WorksheetFunction wrapper on every path, including
-                                ' when RTD throws. The returned str holds only a value, not a COM
+                                ' when RTD throws. The returned result holds only a value, not a COM
                                 ' object.
                                 Marshal.ReleaseComObject(wsFunction)
                             End Try
-                            Return str
+                            Return result
                         Else
                             Return "Cannot connect to the QS RTD server."
                         End If
@@ -216,8 +216,8 @@ Public Class XLLBrokersAdditionalModule
             Catch ex As COMException
                 LogMessageToFile(progId)
                 LogMessageToFile(server)
-                LogMessageToFile(arg1)
-                LogMessageToFile(arg2)
+                LogMessageToFile(symbol)
+                LogMessageToFile(fieldName)
                 LogMessageToFile(ex)
                 Return "Cannot connect to the QS RTD server."
             Catch ex As Exception
