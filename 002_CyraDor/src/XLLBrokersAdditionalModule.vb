@@ -826,9 +826,9 @@ Public Class XLLBrokersAdditionalModule
                 ' Strips an exchange suffix only when there is exactly one colon. For example,
                 ' "MSFT:US" becomes "MSFT". "MSFT" is passed through unchanged, and "A:B:C" also
                 ' stays whole, because it splits into three parts.
-                Dim t() As String = Symbol.Split(New Char() {":"c})
-                If t.Length = 2 Then
-                    Symbol = t(0)
+                Dim symbolParts() As String = Symbol.Split(New Char() {":"c})
+                If symbolParts.Length = 2 Then
+                    Symbol = symbolParts(0)
                 Else
                     Symbol = Symbol
                 End If
@@ -850,15 +850,15 @@ Public Class XLLBrokersAdditionalModule
             Try
                 ' A Nothing to_format makes ToUpper throw, and the message is returned as the cell
                 ' value.
-                Dim toExcLocal As String = to_format.ToUpper()
+                Dim targetFormat As String = to_format.ToUpper()
                 ' An empty to_format falls back to "QM". Any other value goes to the factory
                 ' unchanged after uppercasing.
-                If String.IsNullOrEmpty(toExcLocal) Then
-                    toExcLocal = "QM"
+                If String.IsNullOrEmpty(targetFormat) Then
+                    targetFormat = "QM"
                 End If
 
                 Dim factory = New OptionSymbolFactory()
-                Dim convertedSymbol = factory.Create(OptionSymbol, toExcLocal)
+                Dim convertedSymbol = factory.Create(OptionSymbol, targetFormat)
 
                 Return convertedSymbol.ToString()
             Catch ex As Exception
