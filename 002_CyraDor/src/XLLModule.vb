@@ -138,30 +138,30 @@ Partial Public Class XLLModule
         Public Shared Function GetCallerAddress()
 
             Try
-                Dim tempRef As AddinExpress.MSO.ADXExcelRef = TryCast(_Module.CallWorksheetFunction(AddinExpress.MSO.ADXExcelWorksheetFunction.Caller), AddinExpress.MSO.ADXExcelRef)
-                If tempRef Is Nothing Then Return Nothing
+                Dim callerRef As AddinExpress.MSO.ADXExcelRef = TryCast(_Module.CallWorksheetFunction(AddinExpress.MSO.ADXExcelWorksheetFunction.Caller), AddinExpress.MSO.ADXExcelRef)
+                If callerRef Is Nothing Then Return Nothing
 
-                Dim t As String = (_Module.CallWorksheetFunction(AddinExpress.MSO.ADXExcelWorksheetFunction.SheetNm, tempRef)).ToString
+                Dim qualifiedSheetName As String = (_Module.CallWorksheetFunction(AddinExpress.MSO.ADXExcelWorksheetFunction.SheetNm, callerRef)).ToString
                 ' Excel references are zero-based, so 1 is added to get the row and column numbers
                 ' that Cells expects.
-                Dim top As Integer = tempRef.RowFirst + 1
-                Dim bottom As Integer = tempRef.RowLast + 1
-                Dim left As Integer = tempRef.ColumnFirst + 1
-                Dim right As Integer = tempRef.ColumnLast + 1
+                Dim top As Integer = callerRef.RowFirst + 1
+                Dim bottom As Integer = callerRef.RowLast + 1
+                Dim left As Integer = callerRef.ColumnFirst + 1
+                Dim right As Integer = callerRef.ColumnLast + 1
                 Dim sameCell As Boolean = top = bottom AndAlso left = right
                 Dim cellNotation As String = ""
                 cellNotation = top.ToString + "-" + left.ToString
                 If Not sameCell Then cellNotation = cellNotation + ":R" + bottom.ToString + "C" + right.ToString
                 ' The first part of cellNotation is the row and the second is the column, matching
                 ' the argument order of Cells(row, column).
-                Dim TopLeft_Column As Integer = CInt(cellNotation.Split("-"c)(0))
-                Dim TopLeft_Row As Integer = CInt(cellNotation.Split("-"c)(1).Split(":"c)(0))
+                Dim TopLeft_Row As Integer = CInt(cellNotation.Split("-"c)(0))
+                Dim TopLeft_Column As Integer = CInt(cellNotation.Split("-"c)(1).Split(":"c)(0))
                 ' SheetNm gives text such as "[Book1.xlsx]Sheet1", which splits into the workbook
                 ' "Book1.xlsx" and the sheet "Sheet1".
-                Dim sheetname As String = t.Split("]"c)(0).Replace("[", "")
-                Dim sheetadress As String = t.Split("]"c)(1)
+                Dim workbookName As String = qualifiedSheetName.Split("]"c)(0).Replace("[", "")
+                Dim sheetName As String = qualifiedSheetName.Split("]"c)(1)
 
-                Return AddinModule.CurrentInstance.ExcelApp.Workbooks.Item(sheetname).Sheets(sheetadress).cells(TopLeft_Column, TopLeft_Row)
+                Return AddinModule.CurrentInstance.ExcelApp.Workbooks.Item(workbookName).Sheets(sheetName).cells(TopLeft_Row, TopLeft_Column)
 
             Catch ex As Exception
                 Logging.LogMessageToFile(ex, Nothing)
