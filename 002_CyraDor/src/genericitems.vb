@@ -95,7 +95,6 @@ Module genericitems
         Dim FILE_NAME As String = AddinModule.GetTempFolder() & "\stk_lst" & My.Settings.LoadedSymbolsList & ".txt"
 
         Dim objReader As New System.IO.StreamReader(FILE_NAME)
-        Dim counter As Integer = 0
         Do While objReader.Peek() <> -1
             buffer = buffer & objReader.ReadLine()
         Loop
@@ -107,11 +106,9 @@ Module genericitems
     End Function
 
     Public Function underlyingsymbol(ByVal optionsymbol) As String
-        Dim Pattern As String = "^[a-zA-Z]*$"
         ' Keeps the leading letters and spaces, so "ABC123" gives "ABC". A symbol that starts with
         ' a digit gives an empty string.
-        Dim Match As String = Regex.Match(optionsymbol, "^[A-Za-z ]+").ToString
-        underlyingsymbol = Match
+        underlyingsymbol = Regex.Match(optionsymbol, "^[A-Za-z ]+").ToString
 
 
     End Function
@@ -184,7 +181,6 @@ Module genericitems
                 InSymbolTable = "None"
                 Return InSymbolTable
             End Try
-            Dim counter As Integer = 0
             For Each c In tableRange.Rows(1).cells
 
                 If c.Value <> "Date" Then
@@ -195,7 +191,6 @@ Module genericitems
                         InSymbolTable = "None"
                         Return InSymbolTable
                     End Try
-                    counter += 1
                 End If
             Next
             ' Drops the leading "+". For example, IBM-Open, IBM-Close, MSFT-Close gives "IBM+MSFT"
@@ -239,10 +234,8 @@ Module genericitems
     ''' <returns></returns>
     Public Function CleanListOfStocks() As String
         Dim txt As String
-        Dim tickerName As String
 
         Try
-            Dim ext As Integer
             txt = ""
             For Each Cell In AddinModule.CurrentInstance.ExcelApp.Selection
 
@@ -254,7 +247,6 @@ Module genericitems
                         End If
                     End If
                 End If
-                ext = 8
             Next
 
 
@@ -269,7 +261,6 @@ Module genericitems
     Public Function GetListOfStocksFromSelection() As List(Of String)
         Dim stringlist As New List(Of String)
         Try
-            Dim ext As Integer
             For Each Cell In AddinModule.CurrentInstance.ExcelApp.Selection
                 If IsNumeric(Cell.value) = False Then
                     If String.IsNullOrEmpty(Cell.text) = False Then
@@ -305,8 +296,6 @@ Module genericitems
     ''' <returns></returns>
     Public Function CleanListOfStocksIndex() As String
         Dim txt As String
-        Dim tickerName As String
-        Dim ext As Integer
         txt = ""
         For Each Cell In AddinModule.CurrentInstance.ExcelApp.Selection
 
@@ -394,13 +383,13 @@ Module genericitems
         ' returned instead, 0 for a symbol with no quotes.
         If Not publicvars.SymbolQuoteDicHistory.ContainsKey(Symbol) Then Return 0
         ' The cache has no order of its own: the latest quotes by timestamp, newest first.
-        Dim lol As Array = publicvars.SymbolQuoteDicHistory(Symbol).OrderByDescending(Function(item) CType(item.Value, ddfplus.Quote).Timestamp).Take(TimePeriod + 1).ToArray
-        If lol.Length < (TimePeriod + 1) Then
-            Return lol.Length
+        Dim latestQuotes As Array = publicvars.SymbolQuoteDicHistory(Symbol).OrderByDescending(Function(item) CType(item.Value, ddfplus.Quote).Timestamp).Take(TimePeriod + 1).ToArray
+        If latestQuotes.Length < (TimePeriod + 1) Then
+            Return latestQuotes.Length
         End If
-        Dim inputdoubledata(lol.GetUpperBound(0)) As Double
-        For i As Integer = 0 To UBound(lol)
-            Dim q As ddfplus.Quote = lol(i).Value
+        Dim inputdoubledata(latestQuotes.GetUpperBound(0)) As Double
+        For i As Integer = 0 To UBound(latestQuotes)
+            Dim q As ddfplus.Quote = latestQuotes(i).Value
             ' Uses the last price of the quote's first session.
             inputdoubledata(i) = q.Sessions(0).Last
         Next
@@ -409,8 +398,8 @@ Module genericitems
 
         If IndicatorCode = "RSI" Then
             ' With 15 prices and a lookback of 14, this array holds 15 - 14 = 1 value.
-            Dim outputdata(UBound(lol) - TicTacTec.TA.Library.Core.RsiLookback(TimePeriod)) As Double
-            Dim returnCode As TicTacTec.TA.Library.Core.RetCode = TicTacTec.TA.Library.Core.Rsi(0, UBound(lol), inputdoubledata, TimePeriod, Nothing, Nothing, outputdata)
+            Dim outputdata(UBound(latestQuotes) - TicTacTec.TA.Library.Core.RsiLookback(TimePeriod)) As Double
+            TicTacTec.TA.Library.Core.Rsi(0, UBound(latestQuotes), inputdoubledata, TimePeriod, Nothing, Nothing, outputdata)
             Array.Reverse(outputdata)
             Return outputdata(0)
         Else
