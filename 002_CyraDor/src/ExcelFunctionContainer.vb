@@ -5,7 +5,6 @@ Public Module ExcelFunctionContainer
     Public Function NeedUserApproval(functionName As String) As Boolean
         Dim xlApp As Microsoft.Office.Interop.Excel._Application = AddinModule.CurrentInstance.ExcelApp
         Try
-            Dim xlApp1 As Microsoft.Office.Interop.Excel._Application = AddinModule.CurrentInstance.ExcelApp
             Dim reference As AddinExpress.MSO.ADXExcelRef = TryCast(AddinExpress.MSO.ADXXLLModule.CurrentInstance.CallWorksheetFunction(AddinExpress.MSO.ADXExcelWorksheetFunction.Caller), AddinExpress.MSO.ADXExcelRef)
             Dim cellAddress As String = reference.ConvertToA1Style()
 
@@ -24,7 +23,6 @@ Public Module ExcelFunctionContainer
     Public Sub SetApprovalStatus(functionName As String, needApproval As Boolean)
         Dim xlApp As Microsoft.Office.Interop.Excel._Application = AddinModule.CurrentInstance.ExcelApp
         Try
-            Dim xlApp1 As Microsoft.Office.Interop.Excel._Application = AddinModule.CurrentInstance.ExcelApp
             Dim reference As AddinExpress.MSO.ADXExcelRef = TryCast(AddinExpress.MSO.ADXXLLModule.CurrentInstance.CallWorksheetFunction(AddinExpress.MSO.ADXExcelWorksheetFunction.Caller), AddinExpress.MSO.ADXExcelRef)
             Dim cellAddress As String = reference.ConvertToA1Style()
 
