@@ -36,10 +36,10 @@ Module GeneralFunctions
 
 		If txt Is Nothing Then Return Nothing
 
-		Dim dblValue As String = normalizeDecimalSeparator(txt) 'Convert decimal separator accordingly
+		Dim normalizedText As String = normalizeDecimalSeparator(txt) 'Convert decimal separator accordingly
 
 		' Maybe it's a number?
-		If (IsNumeric(dblValue)) Then Return CDbl(dblValue)
+		If (IsNumeric(normalizedText)) Then Return CDbl(normalizedText)
 
 		' Handle empty numbers
 		If txt = "0" OrElse txt.ToLower = "null" Then Return 0.0
