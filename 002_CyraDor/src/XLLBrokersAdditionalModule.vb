@@ -829,8 +829,6 @@ Public Class XLLBrokersAdditionalModule
                 Dim symbolParts() As String = Symbol.Split(New Char() {":"c})
                 If symbolParts.Length = 2 Then
                     Symbol = symbolParts(0)
-                Else
-                    Symbol = Symbol
                 End If
                 ' Built in the "QM" format. The strike is passed as given; the worksheet example
                 ' rounds it with MROUND to a multiple of 5 before calling.

@@ -158,7 +158,6 @@ Module genericitems
                 End Try
             End If
         Next
-        symbolList = symbolList
         SymbolsInTableRange = symbolList
 
     End Function
