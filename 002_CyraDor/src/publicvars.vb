@@ -26,7 +26,7 @@ Module publicvars
     ''' Field initializers run in declaration order, so this and the matching line at the end mark
     ''' the start and end of module setup in debug output.
     ''' </summary>
-    Public testmesage As String = givemessage("Just entered Public Vars")
+    Public testmessage As String = givemessage("Just entered Public Vars")
     Public chart_Type_Val As String = ""
     Public CallingButtonCaption As String = ""
     Public debug1 As String = ""
@@ -170,10 +170,10 @@ Module publicvars
         End If
     End Function
 
-    Public ListOfStreamingTimeStanmps As New List(Of Date)
+    Public ListOfStreamingTimeStamps As New List(Of Date)
     Public qmTimeOfLastMessage As Date
 
-    Public testmesage1 As String = givemessage("Just completed Public Vars")
+    Public testmessage1 As String = givemessage("Just completed Public Vars")
 
     Public columnTypeDict As Dictionary(Of String, Type)
 End Module
