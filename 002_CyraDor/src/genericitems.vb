@@ -44,11 +44,11 @@ Module genericitems
     ''' Must run before the new value is written, because the cell's current value is the old price
     ''' to compare against.
     ''' </summary>
-    Public Sub DoFormatTicksQS(ByVal callerAddress As Object, ByVal newValue As Object, symbolType As String)
+    Public Sub DoFormatTicksQS(ByVal callerAddress As Object, ByVal newValue As Object, categoryType As String)
         ' Outside a cell (Evaluate, a call from code) there is no calling cell to colour.
         If callerAddress Is Nothing Then Exit Sub
 
-        If (symbolType = "Quotes" Or symbolType = "Options" = True And symbolType <> "NA") Then
+        If (categoryType = "Quotes" Or categoryType = "Options" = True And categoryType <> "NA") Then
             Dim oldValue
             Try
                 ' Reading the value can throw, and then the old price counts as 0.
@@ -56,14 +56,14 @@ Module genericitems
             Catch ex As Exception
                 oldValue = 0
             End Try
-            If IsNumeric(newValue) And IsNumeric(oldValue) = True And (symbolType = "Quotes" Or symbolType = "Options" = True And symbolType <> "NA") = True Then
+            If IsNumeric(newValue) And IsNumeric(oldValue) = True And (categoryType = "Quotes" Or categoryType = "Options" = True And categoryType <> "NA") = True Then
                 ' In the default palette, ColorIndex 3 is red (price fell) and 10 is green (price
                 ' rose). Equal values leave the colour as it is.
                 If newValue < oldValue Then callerAddress.Font.ColorIndex = 3
                 If newValue > oldValue Then callerAddress.Font.ColorIndex = 10
             End If
         Else
-            ' Other symbol types get the default black font, so no tick colour is left over.
+            ' Other categories get the default black font, so no tick colour is left over.
             callerAddress.Font.ColorIndex = 1
         End If
     End Sub
