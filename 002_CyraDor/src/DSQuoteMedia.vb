@@ -124,7 +124,7 @@ Public Class DSQuoteMedia
                 ' value is discarded. The three options are then read again, so the add-in counts
                 ' as active only if all are set after that call.
                 If String.IsNullOrWhiteSpace(_applicationOptions.QuoteMediaWebMasterId) OrElse String.IsNullOrWhiteSpace(_applicationOptions.QuoteMediaUser) OrElse String.IsNullOrWhiteSpace(_applicationOptions.QuoteMediaPassword) Then
-                    Dim sid As String = _authenticationProvider.GetSid()
+                    _authenticationProvider.GetSid()
                     Return Not String.IsNullOrWhiteSpace(_applicationOptions.QuoteMediaWebMasterId) AndAlso Not String.IsNullOrWhiteSpace(_applicationOptions.QuoteMediaUser) AndAlso Not String.IsNullOrWhiteSpace(_applicationOptions.QuoteMediaPassword)
                 End If
 
@@ -264,9 +264,7 @@ Public Class DSQuoteMedia
         ' finish. The cache loop below is then skipped, so nothing from this run is cached.
         Parallel.ForEach(calls, Sub(x)
 
-                                    Dim quoteSet As Dictionary(Of String, Dictionary(Of String, String)) = GetQuotes(x.ToArray)
-
-                                    quotes.Enqueue(quoteSet)
+                                    quotes.Enqueue(GetQuotes(x.ToArray))
 
                                 End Sub)
 

@@ -229,7 +229,6 @@ Public MustInherit Class DataSeller
     End Function
     Private Sub GetRelevantJProperties(jsonObj As JProperty, func As DataSellerFunction, ByRef list As List(Of JProperty))
         If Not jsonObj.Name Is Nothing AndAlso func.RelevantAttributes.Contains(jsonObj.Name) Then list.Add(jsonObj)
-        Dim childAttributes = jsonObj.Children(Of JProperty).Where(Function(x) Not x.Name Is Nothing AndAlso func.RelevantNodes.Contains(x.Name.ToString)).ToArray
         If jsonObj.Count > 0 Then
             ' Overloads are picked by the static type: JToken children go to the JToken overload,
             ' JProperty children to this one.
@@ -243,8 +242,7 @@ Public MustInherit Class DataSeller
     End Sub
     Private Sub GetRelevantJProperties(jsonObj As JToken, func As DataSellerFunction, ByRef list As List(Of JProperty))
         If jsonObj.Count > 0 Then
-            Dim child1 = jsonObj.Children(Of JProperty).ToArray
-            For Each child In child1
+            For Each child In jsonObj.Children(Of JProperty).ToArray
                 GetRelevantJProperties(child, func, list)
             Next
             ' Property children were visited by the loop above; only the others (values, array

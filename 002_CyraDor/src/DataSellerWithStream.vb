@@ -54,7 +54,6 @@ Public MustInherit Class DataSellerWithStream
                 ' The format is applied to the cell that called the worksheet function.
                 DoFormatTicks(XLLModule.XLLContainer.GetCallerAddress, r)
             Catch ex As Exception
-                Dim sx As String = ex.Message
                 LogMessageToFile(ex)
             Finally
                 Marshal.ReleaseComObject(s)

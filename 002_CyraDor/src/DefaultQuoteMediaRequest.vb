@@ -135,8 +135,7 @@ Public Class DefaultQuoteMediaRequest
 
         Dim sid = _authenticationProvider.GetSid()
 
-        Dim requestUrl = $"{_applicationOptions.QuoteMediaApiUrl}{method}.xml?webmasterId={_applicationOptions.QuoteMediaWebMasterId}&sid={sid}{args}"
-        Return requestUrl
+        Return $"{_applicationOptions.QuoteMediaApiUrl}{method}.xml?webmasterId={_applicationOptions.QuoteMediaWebMasterId}&sid={sid}{args}"
 
     End Function
 

@@ -61,8 +61,7 @@ Public Class QuoteMediaAuthenticationProvider
         End If
 
         ' Returns vbNullString when login fails, so callers can receive Nothing here.
-        Dim sid = ForceAuthenticate()
-        Return sid
+        Return ForceAuthenticate()
 
     End Function
 
