@@ -19,7 +19,7 @@ Module GroupCalls
     ''' </summary>
     Sub ApiCallWaitlistAdd(url As String)
         Try
-            Dim test = XLLModule.XLLContainer.ShortURL(url)
+            XLLModule.XLLContainer.ShortURL(url)
             If (APICallWaitList.Contains(GetApiUrl(url))) Then Exit Sub
             APICallWaitList.Add(GetApiUrl(url))
         Catch ex As Exception
@@ -107,8 +107,7 @@ Module GroupCalls
     Private Sub GetGroupCallDataAndStoreToCache(calls As List(Of List(Of String)))
         Dim queueResults = New ConcurrentQueue(Of List(Of Dictionary(Of String, String)))()
         Parallel.ForEach(calls, Sub(x)
-                                    Dim dataCol = GetGroupCallData(x)
-                                    queueResults.Enqueue(dataCol)
+                                    queueResults.Enqueue(GetGroupCallData(x))
                                 End Sub)
 
         'cache results
