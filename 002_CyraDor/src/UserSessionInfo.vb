@@ -20,7 +20,7 @@ Public Class UserSessionInfo
         'But it takes about 0.5 second to get response from this service.
         'So I believe it time on server and clients are different and there can be a conflict because of delay.
         'So it's better not to decrease expiration time
-        Me.ExpiredAt = DateTime.Now.AddMinutes(29)
+        Me.ExpiredAt = DateTime.Now.AddMinutes(DSQuoteMedia.ApiSIDExpireMinutes)
     End Sub
 
 End Class
