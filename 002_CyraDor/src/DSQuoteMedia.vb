@@ -269,13 +269,13 @@ Public Class DSQuoteMedia
                                 End Sub)
 
         ' Cache writes happen only here, on the calling thread, after every request has finished.
-        For Each set1 As Dictionary(Of String, Dictionary(Of String, String)) In quotes
+        For Each quoteSet As Dictionary(Of String, Dictionary(Of String, String)) In quotes
 
-            For Each Symbol As KeyValuePair(Of String, Dictionary(Of String, String)) In set1
+            For Each symbolFields As KeyValuePair(Of String, Dictionary(Of String, String)) In quoteSet
 
-                For Each v2 As KeyValuePair(Of String, String) In Symbol.Value
+                For Each field As KeyValuePair(Of String, String) In symbolFields.Value
 
-                    AddToCache(Symbol.Key, v2.Key, v2.Value)
+                    AddToCache(symbolFields.Key, field.Key, field.Value)
 
                 Next
 
@@ -312,16 +312,16 @@ Public Class DSQuoteMedia
 
                 ' Only grandchildren of each quote element are read. Each one stores the value of
                 ' its first child node, so leaf elements give their text.
-                For Each c2 As XmlNode In symbol
+                For Each section As XmlNode In symbol
 
-                    For Each c3 As XmlNode In c2.ChildNodes
+                    For Each field As XmlNode In section.ChildNodes
 
                         ' Children of a DIVIDEND element are flattened into the same map as the
                         ' other fields. A name clash there throws outside the inner Try, so the
                         ' remaining fields of that symbol are skipped.
-                        If c3.Name.ToUpper = "DIVIDEND" Then
-                            For Each c4 As XmlNode In c3.ChildNodes
-                                If c4.HasChildNodes Then quotes(symstr).Add(c4.Name.ToUpper, c4.FirstChild.Value)
+                        If field.Name.ToUpper = "DIVIDEND" Then
+                            For Each dividendField As XmlNode In field.ChildNodes
+                                If dividendField.HasChildNodes Then quotes(symstr).Add(dividendField.Name.ToUpper, dividendField.FirstChild.Value)
                             Next
                         End If
 
@@ -332,7 +332,7 @@ Public Class DSQuoteMedia
                             ' A field name repeated within one quote makes Add throw. The message
                             ' box reports it, the first value is kept, and reading continues with
                             ' the next field.
-                            If c3.HasChildNodes Then quotes(symstr).Add(c3.Name.ToUpper, c3.FirstChild.Value)
+                            If field.HasChildNodes Then quotes(symstr).Add(field.Name.ToUpper, field.FirstChild.Value)
 
                         Catch ex As Exception
 

@@ -276,16 +276,16 @@ Public MustInherit Class DataSeller
     End Function
     Public Function ClearOwnCache()
         Try
-            Dim x As Short = 0
+            Dim removedCount As Short = 0
             Dim ownCacheCriteria As String = "DATASELLER_" + Prefix.ToUpper
             ' StartsWith is case-sensitive, so only keys written in upper case with this prefix
             ' are removed.
             For Each item In From l In mycache Where l.Key.StartsWith(ownCacheCriteria)
                 mycache.Remove(item.Key)
-                x += 1
+                removedCount += 1
             Next
 
-            Debug.WriteLine(String.Format("Cleared {0} items from {1} cache.", x, ownCacheCriteria))
+            Debug.WriteLine(String.Format("Cleared {0} items from {1} cache.", removedCount, ownCacheCriteria))
             Return True
         Catch ex As Exception
             LogMessageToFile(ex)

@@ -47,18 +47,18 @@ Public MustInherit Class DataSellerWithStream
     ''' </summary>
     Public Function RTDFunction(Symbol As String, Metric As String) As Object
         Try
-            Dim s As Excel.WorksheetFunction = AddinModule.CurrentInstance.ExcelApp.WorksheetFunction
-            Dim r As Object = Nothing
+            Dim worksheetFunctions As Excel.WorksheetFunction = AddinModule.CurrentInstance.ExcelApp.WorksheetFunction
+            Dim value As Object = Nothing
             Try
-                r = s.RTD("cyrador.quotestrtd", "", "RealTime", Symbol, Metric, Me.Code)
+                value = worksheetFunctions.RTD("cyrador.quotestrtd", "", "RealTime", Symbol, Metric, Me.Code)
                 ' The format is applied to the cell that called the worksheet function.
-                DoFormatTicks(XLLModule.XLLContainer.GetCallerAddress, r)
+                DoFormatTicks(XLLModule.XLLContainer.GetCallerAddress, value)
             Catch ex As Exception
                 LogMessageToFile(ex)
             Finally
-                Marshal.ReleaseComObject(s)
+                Marshal.ReleaseComObject(worksheetFunctions)
             End Try
-            Return r
+            Return value
         Catch ex As Exception
             LogMessageToFile(ex)
             Return Nothing

@@ -57,11 +57,11 @@ Public Class DefaultQuoteMediaRequest
         Dim dataSellerFunction = _dataSeller.Functions.Where(Function(x) x.Name.ToUpper() = method.ToUpper()).First
 
         ' The function's registered name is used in the URL, not the caller's casing.
-        Dim request = GetRequestUrl(dataSellerFunction.Name)
+        Dim requestUrl = GetRequestUrl(dataSellerFunction.Name)
         _progressReporter.Init($"Processing {dataSellerFunction.Name} request")
         _progressReporter.SetProgress(0)
 
-        Dim response = WebRequestHelper.GetString(request)
+        Dim response = WebRequestHelper.GetString(requestUrl)
 
         If _cancellationToken.IsCancellationRequested Then
             Return New DataTable
@@ -73,9 +73,9 @@ Public Class DefaultQuoteMediaRequest
 
         ' Service errors arrive inside the XML and are raised as a WebRequestException with
         ' status 500.
-        Dim errorNode = xmlDocument.SelectNodes("/results/error/faultstring")
-        If errorNode IsNot Nothing AndAlso errorNode.Count > 0 Then
-            Throw New WebRequestException(HttpStatusCode.InternalServerError, errorNode(0).FirstChild.Value)
+        Dim errorNodes = xmlDocument.SelectNodes("/results/error/faultstring")
+        If errorNodes IsNot Nothing AndAlso errorNodes.Count > 0 Then
+            Throw New WebRequestException(HttpStatusCode.InternalServerError, errorNodes(0).FirstChild.Value)
         End If
 
         Dim result As DataTable = ParseResponse(xmlDocument, dataSellerFunction)
@@ -154,7 +154,7 @@ Public Class DefaultQuoteMediaRequest
         While counter < xmlRows.Length
             Dim currentMainXmlRowStr As String = xmlRows(counter)
             Dim xmlNodeRows = xmlResponse.SelectNodes(currentMainXmlRowStr)
-            Dim columnCount As Integer = 0
+            Dim matchIndex As Integer = 0
             Dim currentDatatableRow As DataRow
             For Each xmlNode As XmlNode In xmlNodeRows
                 If currentMainXmlRowStr = func.RelevantNodes(0) Then
@@ -204,12 +204,12 @@ Public Class DefaultQuoteMediaRequest
                     Else
                         ' Needs at least as many rows as matches of this XPath, or the index
                         ' is out of range.
-                        resultTable.Rows(columnCount)(columnName) = columnValue
+                        resultTable.Rows(matchIndex)(columnName) = columnValue
                     End If
                 Next
                 ' Counts the matches of the current XPath. It serves as the row index for the
                 ' later XPaths.
-                columnCount += 1
+                matchIndex += 1
                 If currentMainXmlRowStr = func.RelevantNodes(0) Then
                     resultTable.Rows.Add(currentDatatableRow)
                 End If
