@@ -442,11 +442,11 @@ Public Class QuoteMediaRtdClient
         Try
             ' Works on a snapshot of the keys. With no symbols it leaves the Try before any server
             ' call. If Unsubscribe throws, RTDSymbols is left as it was.
-            Dim collections As KeyValuePair(Of String, SymbolInfo)()
+            Dim snapshot As KeyValuePair(Of String, SymbolInfo)()
             SyncLock Me.RTDSymbols
-                collections = Me.RTDSymbols.ToArray()
+                snapshot = Me.RTDSymbols.ToArray()
             End SyncLock
-            Dim currentSymbols As String() = collections.Select(Function(x) x.Key).ToArray()
+            Dim currentSymbols As String() = snapshot.Select(Function(x) x.Key).ToArray()
 
             If Not (currentSymbols.Any()) Then
                 Exit Try
@@ -628,9 +628,9 @@ Public Class QuoteMediaRtdClient
             ' upper-cased name, so field lookups match property names in any casing. Symbol is
             ' read late bound, and a failure on one property skips only that property.
             Dim properties As PropertyInfo() = message.GetType().GetProperties()
-            For Each t As PropertyInfo In properties
+            For Each messageProperty As PropertyInfo In properties
                 Try
-                    Me.AddToCache(message.Symbol, t.Name, t.GetValue(message))
+                    Me.AddToCache(message.Symbol, messageProperty.Name, messageProperty.GetValue(message))
                 Catch ex As Exception
                     Logging.LogMessageToFile(ex)
                 End Try
@@ -681,23 +681,23 @@ Public Class QuoteMediaRtdClient
 
 
         Try
-            Dim collections As KeyValuePair(Of String, SymbolInfo)()
+            Dim snapshot As KeyValuePair(Of String, SymbolInfo)()
             SyncLock Me.RTDSymbols
-                collections = Me.RTDSymbols.ToArray()
+                snapshot = Me.RTDSymbols.ToArray()
             End SyncLock
 
             'Checking if there are symbols queued
-            If collections.Any() Then
+            If snapshot.Any() Then
                 ' Symbols age only on passes where at least one symbol got a request since the
                 ' last check. If nothing was requested, no symbol ages or is removed. With the
                 ' threshold 3, a symbol with no requests while others have them goes 0, 1, 2, 3, 4
                 ' over four passes and is unsubscribed on the fifth, when its level 4 exceeds 3.
-                If collections.Max(Function(x) x.Value.UpdatesSinceLastCheck) > 0 Then
+                If snapshot.Max(Function(x) x.Value.UpdatesSinceLastCheck) > 0 Then
 
                     ' There are symbols that got updated.
                     ' The others have a garbage level increase
                     Dim removableSymbols As List(Of String) = New List(Of String)
-                    For Each symbolInfo As KeyValuePair(Of String, SymbolInfo) In collections
+                    For Each symbolInfo As KeyValuePair(Of String, SymbolInfo) In snapshot
                         If symbolInfo.Value.UpdatesSinceLastCheck > 0 Then
                             symbolInfo.Value.ClearGarbageLevel()
 
@@ -715,7 +715,7 @@ Public Class QuoteMediaRtdClient
 
                 End If
                 ' Symbols unsubscribed above are still in the snapshot and are left out.
-                Dim offlineSymbols As String() = (From x In collections
+                Dim offlineSymbols As String() = (From x In snapshot
                                                   Where (x.Value.Status = SymbolStatus.Offline AndAlso Me.IsQueueed(x.Key))
                                                   Select x.Key).ToArray()
 
@@ -821,10 +821,10 @@ Public Class QuoteMediaRtdClient
                 Return Nothing
             End If
 
-            Dim [object] As Object = Me.RTDCache(Symbol)(Metric)
+            Dim value As Object = Me.RTDCache(Symbol)(Metric)
 
-            If Not (TypeOf ([object]) Is String) Then
-                Return [object]
+            If Not (TypeOf (value) Is String) Then
+                Return value
             End If
 
             Return GeneralFunctions.ConvertToAppropriateType(CStr(Me.RTDCache(Symbol)(Metric)))
