@@ -76,8 +76,8 @@ Module GroupCalls
             Else
                 ' Each group holds at most groupsize urls, e.g. 250 urls give groups of 100, 100
                 ' and 50.
-                For niXi = 0 To totalCallCount Step groupsize
-                    allGroups.Add(calls.GetRange(niXi, Math.Min(Math.Min(groupsize, totalCallCount - 1), totalCallCount - niXi)))
+                For groupStart = 0 To totalCallCount Step groupsize
+                    allGroups.Add(calls.GetRange(groupStart, Math.Min(Math.Min(groupsize, totalCallCount - 1), totalCallCount - groupStart)))
                 Next
             End If
 
@@ -111,10 +111,10 @@ Module GroupCalls
                                 End Sub)
 
         'cache results
-        For Each bathes In queueResults
-            For Each batch In bathes
-                For Each batchClient In batch
-                    publicvars.mycache.Add(GetCacheUrlFromApiUrl(batchClient.Key), batchClient.Value, True)
+        For Each batches In queueResults
+            For Each batch In batches
+                For Each answer In batch
+                    publicvars.mycache.Add(GetCacheUrlFromApiUrl(answer.Key), answer.Value, True)
                 Next
             Next
 
@@ -126,10 +126,10 @@ Module GroupCalls
     ''' Posts {"routes": [...]} and expects {"response": [{url: value}, ...]}. A reply without
     ''' "response" gives an empty list.
     ''' </summary>
-    Private Function GetGroupCallData(callSymbols As List(Of String)) As List(Of Dictionary(Of String, String))
+    Private Function GetGroupCallData(callUrls As List(Of String)) As List(Of Dictionary(Of String, String))
         Dim packets As Dictionary(Of String, List(Of String)) = New Dictionary(Of String, List(Of String))()
 
-        packets("routes") = callSymbols
+        packets("routes") = callUrls
         Dim postJson = JsonConvert.SerializeObject(packets) 'use JSON serializer for the posting data
 
         Dim byteArray = System.Text.Encoding.Default.GetBytes(postJson)

@@ -129,10 +129,10 @@ Module IndicatorContainer
 
 
     Private Function IsLimitExceeded(indicator As IIndicator) As Boolean
-        Dim arr As String() = _container.Select(Function(x) x.Symbol.ToUpper()).Distinct().ToArray()
+        Dim heldSymbols As String() = _container.Select(Function(x) x.Symbol.ToUpper()).Distinct().ToArray()
         ' A new symbol is refused only once more than 100 distinct symbols are held. With exactly
         ' 100, another is still accepted, so up to 101 can exist. Known symbols always pass, and
         ' the comparison ignores case.
-        Return arr.Length > 100 AndAlso Not arr.Contains(indicator.Symbol.ToUpper())
+        Return heldSymbols.Length > 100 AndAlso Not heldSymbols.Contains(indicator.Symbol.ToUpper())
     End Function
 End Module
