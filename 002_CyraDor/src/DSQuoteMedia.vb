@@ -540,7 +540,7 @@ Public Class DSQuoteMedia
 
     Public Overrides Function IsRTDSymbolQueued(symbol As String) As Boolean
 
-        Return _rtdClient.IsQueueed(symbol)
+        Return _rtdClient.IsQueued(symbol)
 
     End Function
 

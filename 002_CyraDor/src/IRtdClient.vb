@@ -20,7 +20,7 @@ Public Interface IRtdClient
 
     Sub Queue(ByVal ParamArray symbols As String())
 
-    Function IsQueueed(ByVal symbol As String) As Boolean
+    Function IsQueued(ByVal symbol As String) As Boolean
 
     Sub SubmitRequest(symbol As String)
 

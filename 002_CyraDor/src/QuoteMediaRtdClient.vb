@@ -361,7 +361,7 @@ Public Class QuoteMediaRtdClient
         End SyncLock
     End Sub
 
-    Public Function IsQueueed(symbol As String) As Boolean Implements IRtdClient.IsQueueed
+    Public Function IsQueued(symbol As String) As Boolean Implements IRtdClient.IsQueued
         Dim upperSymbol As String = symbol.ToUpper()
         SyncLock Me.RTDSymbols
             Return Me.RTDSymbols.ContainsKey(upperSymbol)
@@ -704,7 +704,7 @@ Public Class QuoteMediaRtdClient
                         ElseIf symbolInfo.Value.GarbageCollectorLevel > QuoteMediaRtdClient.RtdGarbageCollectorThreshold Then
                             removableSymbols.Add(symbolInfo.Key)
                         Else
-                            symbolInfo.Value.IncreaseGerbageLevel()
+                            symbolInfo.Value.IncreaseGarbageLevel()
                         End If
                     Next
 
@@ -716,7 +716,7 @@ Public Class QuoteMediaRtdClient
                 End If
                 ' Symbols unsubscribed above are still in the snapshot and are left out.
                 Dim offlineSymbols As String() = (From x In snapshot
-                                                  Where (x.Value.Status = SymbolStatus.Offline AndAlso Me.IsQueueed(x.Key))
+                                                  Where (x.Value.Status = SymbolStatus.Offline AndAlso Me.IsQueued(x.Key))
                                                   Select x.Key).ToArray()
 
                 'Resubscribing to not subscribed symbols if not already refreshing

@@ -58,7 +58,7 @@ Public Class SymbolInfo
     ''' <summary>
     ''' Increases the garbage level
     ''' </summary>
-    Public Sub IncreaseGerbageLevel()
+    Public Sub IncreaseGarbageLevel()
         Me.garbageLevel += 1
     End Sub
 
