@@ -8,8 +8,8 @@ Imports Pelteren.Common
 Public Class CandleAutoUpdatingCache
     Implements IAutoUpdatingCache(Of CandleStickKey, OpenHighLowCloseModel())
 
-    Private Const MaxConcurentRequests As Integer = 5
-    Protected Const MaxNumberOfOntervals As Integer = 300
+    Private Const MaxConcurrentRequests As Integer = 5
+    Protected Const MaxNumberOfIntervals As Integer = 300
     Private _cache As Dictionary(Of CandleStickKey, OpenHighLowCloseModel())
     Private ReadOnly _dataSeller As IDataSeller
     Private suppressUpdating As Boolean = False

@@ -7,7 +7,7 @@ Public MustInherit Class IndicatorWithCandleCacheBase
 
     Protected ReadOnly _dataSeller As IDataSeller
     Protected ReadOnly _cache As IAutoUpdatingCache(Of CandleStickKey, OpenHighLowCloseModel())
-    Protected Const MaxNumberOfOntervals As Integer = 300
+    Protected Const MaxNumberOfIntervals As Integer = 300
     Private _garbageCollectorCounter As Integer
 
     Public Sub New(ByRef cache As IAutoUpdatingCache(Of CandleStickKey, OpenHighLowCloseModel()), ByRef dataSeller As IDataSeller, symbol As String, interval As Integer, periods As Integer)
