@@ -63,7 +63,7 @@ Public MustInherit Class DataSeller
     ''' rows and columns must match the array's bounds, or Excel will pad or cut the values. For a
     ''' single selected cell at B1 and a 3x2 array, the values land in B3:C5.
     ''' </summary>
-    Private Sub ArrayToSeletion(arr As Object, rows As Integer, columns As Integer)
+    Private Sub ArrayToSelection(arr As Object, rows As Integer, columns As Integer)
         Dim myarr(,) As Object = arr ' array is 0-based
 
         ' Get active cell starting coords

@@ -14,7 +14,7 @@ Public Class QuoteMediaAuthenticationProviderShareSidDecorator
     ''' Serves two purposes: the minimum gap between server session checks, and the longest wait on
     ''' the lock file before it is treated as abandoned.
     ''' </summary>
-    Private Const MaxWaitMiliSeconds = 2000
+    Private Const MaxWaitMilliseconds = 2000
 
     Private ReadOnly _originalProvider As IAuthenticationProvider
     Private ReadOnly _applicationOptions As IApplicationOptions
@@ -86,14 +86,14 @@ Public Class QuoteMediaAuthenticationProviderShareSidDecorator
             ' The reload replaces the whole shared dictionary, so sessions stored by other Excel
             ' instances become visible here.
             RestoreCacheFromFile()
-        ElseIf (sidCache.ContainsKey(key) AndAlso (DateTime.Now - lastSessionValidationTime).TotalMilliseconds > MaxWaitMiliSeconds AndAlso Not IsSessionValid()) Then
+        ElseIf (sidCache.ContainsKey(key) AndAlso (DateTime.Now - lastSessionValidationTime).TotalMilliseconds > MaxWaitMilliseconds AndAlso Not IsSessionValid()) Then
             'Clear invalid session
             RestoreCacheFromFile()
         End If
 
         ' Checked again after the reload, because the file can hold the same rejected sid.
         ' Removing the entry forces a new login below.
-        If (sidCache.ContainsKey(key) AndAlso (DateTime.Now - lastSessionValidationTime).TotalMilliseconds > MaxWaitMiliSeconds AndAlso Not IsSessionValid()) Then
+        If (sidCache.ContainsKey(key) AndAlso (DateTime.Now - lastSessionValidationTime).TotalMilliseconds > MaxWaitMilliseconds AndAlso Not IsSessionValid()) Then
             'Clear invalid session
             SyncLock _fileLock
                 sidCache.Remove(key)
@@ -200,9 +200,9 @@ Public Class QuoteMediaAuthenticationProviderShareSidDecorator
                 ' FileMode.Create truncates the file, so it ends up holding exactly this process's
                 ' dictionary, which ForceAuthenticate has just reloaded from the file.
                 Using stream = File.Open(SharedStorageFilePath, FileMode.Create)
-                    Using writter As New StreamWriter(stream)
+                    Using writer As New StreamWriter(stream)
                         Dim json As String = JsonConvert.SerializeObject(sidCache, Formatting.Indented)
-                        writter.Write(json)
+                        writer.Write(json)
                     End Using
                 End Using
             End SyncLock
@@ -226,7 +226,7 @@ Public Class QuoteMediaAuthenticationProviderShareSidDecorator
         While IsStorageFileLocked()
             Thread.Sleep(100)
 
-            If (elapsed.ElapsedMilliseconds > MaxWaitMiliSeconds) Then
+            If (elapsed.ElapsedMilliseconds > MaxWaitMilliseconds) Then
                 'Deadlock. Unlock file and try again
                 Try
                     elapsed.Stop()
