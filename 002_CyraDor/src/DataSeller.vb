@@ -63,7 +63,7 @@ Public MustInherit Class DataSeller
     ''' rows and columns must match the array's bounds, or Excel will pad or cut the values. For a
     ''' single selected cell at B1 and a 3x2 array, the values land in B3:C5.
     ''' </summary>
-    Private Sub ArrayToSeletion(arr As Object, rows As Integer, columns As Integer)
+    Private Sub ArrayToSelection(arr As Object, rows As Integer, columns As Integer)
         Dim myarr(,) As Object = arr ' array is 0-based
 
         ' Get active cell starting coords
@@ -229,7 +229,6 @@ Public MustInherit Class DataSeller
     End Function
     Private Sub GetRelevantJProperties(jsonObj As JProperty, func As DataSellerFunction, ByRef list As List(Of JProperty))
         If Not jsonObj.Name Is Nothing AndAlso func.RelevantAttributes.Contains(jsonObj.Name) Then list.Add(jsonObj)
-        Dim childAttributes = jsonObj.Children(Of JProperty).Where(Function(x) Not x.Name Is Nothing AndAlso func.RelevantNodes.Contains(x.Name.ToString)).ToArray
         If jsonObj.Count > 0 Then
             ' Overloads are picked by the static type: JToken children go to the JToken overload,
             ' JProperty children to this one.
@@ -243,8 +242,7 @@ Public MustInherit Class DataSeller
     End Sub
     Private Sub GetRelevantJProperties(jsonObj As JToken, func As DataSellerFunction, ByRef list As List(Of JProperty))
         If jsonObj.Count > 0 Then
-            Dim child1 = jsonObj.Children(Of JProperty).ToArray
-            For Each child In child1
+            For Each child In jsonObj.Children(Of JProperty).ToArray
                 GetRelevantJProperties(child, func, list)
             Next
             ' Property children were visited by the loop above; only the others (values, array
@@ -278,16 +276,16 @@ Public MustInherit Class DataSeller
     End Function
     Public Function ClearOwnCache()
         Try
-            Dim x As Short = 0
+            Dim removedCount As Short = 0
             Dim ownCacheCriteria As String = "DATASELLER_" + Prefix.ToUpper
             ' StartsWith is case-sensitive, so only keys written in upper case with this prefix
             ' are removed.
             For Each item In From l In mycache Where l.Key.StartsWith(ownCacheCriteria)
                 mycache.Remove(item.Key)
-                x += 1
+                removedCount += 1
             Next
 
-            Debug.WriteLine(String.Format("Cleared {0} items from {1} cache.", x, ownCacheCriteria))
+            Debug.WriteLine(String.Format("Cleared {0} items from {1} cache.", removedCount, ownCacheCriteria))
             Return True
         Catch ex As Exception
             LogMessageToFile(ex)

@@ -126,9 +126,9 @@ Public Class QuoteMediaRtdClient
 
                 End If
 
-                ' Opens only from the raw states 0, 4 and 5. In any other state the existing
+                ' Opens only from the states Initial, Closed and Failed. In any other state the
                 ' connection is left as is and only the subscriptions are refreshed.
-                If Me.RTDClient.State = 0 OrElse Me.RTDClient.State = 5 OrElse Me.RTDClient.State = 4 Then
+                If Me.RTDClient.State = State.Initial OrElse Me.RTDClient.State = State.Failed OrElse Me.RTDClient.State = State.Closed Then
 
 
                     ' A new sid is fetched on every open.
@@ -173,9 +173,9 @@ Public Class QuoteMediaRtdClient
                 If Not (Me.RTDClient Is Nothing) Then
 
                     ' Closing the connection if it is not already closed
-                    If Not (Me.RTDClient.State = 3) AndAlso
-                           Not (Me.RTDClient.State = 4) AndAlso
-                           Not (Me.RTDClient.State = 5) Then
+                    If Not (Me.RTDClient.State = State.Closing) AndAlso
+                           Not (Me.RTDClient.State = State.Closed) AndAlso
+                           Not (Me.RTDClient.State = State.Failed) Then
 
                         Me.RTDClient.Close()
                     End If
@@ -361,7 +361,7 @@ Public Class QuoteMediaRtdClient
         End SyncLock
     End Sub
 
-    Public Function IsQueueed(symbol As String) As Boolean Implements IRtdClient.IsQueueed
+    Public Function IsQueued(symbol As String) As Boolean Implements IRtdClient.IsQueued
         Dim upperSymbol As String = symbol.ToUpper()
         SyncLock Me.RTDSymbols
             Return Me.RTDSymbols.ContainsKey(upperSymbol)
@@ -442,11 +442,11 @@ Public Class QuoteMediaRtdClient
         Try
             ' Works on a snapshot of the keys. With no symbols it leaves the Try before any server
             ' call. If Unsubscribe throws, RTDSymbols is left as it was.
-            Dim collections As KeyValuePair(Of String, SymbolInfo)()
+            Dim snapshot As KeyValuePair(Of String, SymbolInfo)()
             SyncLock Me.RTDSymbols
-                collections = Me.RTDSymbols.ToArray()
+                snapshot = Me.RTDSymbols.ToArray()
             End SyncLock
-            Dim currentSymbols As String() = collections.Select(Function(x) x.Key).ToArray()
+            Dim currentSymbols As String() = snapshot.Select(Function(x) x.Key).ToArray()
 
             If Not (currentSymbols.Any()) Then
                 Exit Try
@@ -600,9 +600,9 @@ Public Class QuoteMediaRtdClient
 
         Try
 
-            ' On raw state 5 the client is disposed and set to Nothing, and the keep-alive tick
+            ' On state Failed the client is disposed and set to Nothing, and the keep-alive tick
             ' builds a new one.
-            If (newValue = 5) Then
+            If (newValue = State.Failed) Then
                 Me.Disconnect()
             End If
 
@@ -628,9 +628,9 @@ Public Class QuoteMediaRtdClient
             ' upper-cased name, so field lookups match property names in any casing. Symbol is
             ' read late bound, and a failure on one property skips only that property.
             Dim properties As PropertyInfo() = message.GetType().GetProperties()
-            For Each t As PropertyInfo In properties
+            For Each messageProperty As PropertyInfo In properties
                 Try
-                    Me.AddToCache(message.Symbol, t.Name, t.GetValue(message))
+                    Me.AddToCache(message.Symbol, messageProperty.Name, messageProperty.GetValue(message))
                 Catch ex As Exception
                     Logging.LogMessageToFile(ex)
                 End Try
@@ -681,30 +681,30 @@ Public Class QuoteMediaRtdClient
 
 
         Try
-            Dim collections As KeyValuePair(Of String, SymbolInfo)()
+            Dim snapshot As KeyValuePair(Of String, SymbolInfo)()
             SyncLock Me.RTDSymbols
-                collections = Me.RTDSymbols.ToArray()
+                snapshot = Me.RTDSymbols.ToArray()
             End SyncLock
 
             'Checking if there are symbols queued
-            If collections.Any() Then
+            If snapshot.Any() Then
                 ' Symbols age only on passes where at least one symbol got a request since the
                 ' last check. If nothing was requested, no symbol ages or is removed. With the
                 ' threshold 3, a symbol with no requests while others have them goes 0, 1, 2, 3, 4
                 ' over four passes and is unsubscribed on the fifth, when its level 4 exceeds 3.
-                If collections.Max(Function(x) x.Value.UpdatesSinceLastCheck) > 0 Then
+                If snapshot.Max(Function(x) x.Value.UpdatesSinceLastCheck) > 0 Then
 
                     ' There are symbols that got updated.
                     ' The others have a garbage level increase
                     Dim removableSymbols As List(Of String) = New List(Of String)
-                    For Each symbolInfo As KeyValuePair(Of String, SymbolInfo) In collections
+                    For Each symbolInfo As KeyValuePair(Of String, SymbolInfo) In snapshot
                         If symbolInfo.Value.UpdatesSinceLastCheck > 0 Then
                             symbolInfo.Value.ClearGarbageLevel()
 
                         ElseIf symbolInfo.Value.GarbageCollectorLevel > QuoteMediaRtdClient.RtdGarbageCollectorThreshold Then
                             removableSymbols.Add(symbolInfo.Key)
                         Else
-                            symbolInfo.Value.IncreaseGerbageLevel()
+                            symbolInfo.Value.IncreaseGarbageLevel()
                         End If
                     Next
 
@@ -715,8 +715,8 @@ Public Class QuoteMediaRtdClient
 
                 End If
                 ' Symbols unsubscribed above are still in the snapshot and are left out.
-                Dim offlineSymbols As String() = (From x In collections
-                                                  Where (x.Value.Status = SymbolStatus.Offline AndAlso Me.IsQueueed(x.Key))
+                Dim offlineSymbols As String() = (From x In snapshot
+                                                  Where (x.Value.Status = SymbolStatus.Offline AndAlso Me.IsQueued(x.Key))
                                                   Select x.Key).ToArray()
 
                 'Resubscribing to not subscribed symbols if not already refreshing
@@ -760,9 +760,9 @@ Public Class QuoteMediaRtdClient
                     Me.StartStream()
 
                 Else
-                    ' Raw state 4 only triggers Disconnect here. The client is recreated on the
+                    ' State Closed only triggers Disconnect here. The client is recreated on the
                     ' following tick through the branch for a missing client.
-                    If Me.RTDClient.State = 4 Then
+                    If Me.RTDClient.State = State.Closed Then
 
                         ' Handling closed connection
                         Me.Disconnect()
@@ -821,10 +821,10 @@ Public Class QuoteMediaRtdClient
                 Return Nothing
             End If
 
-            Dim [object] As Object = Me.RTDCache(Symbol)(Metric)
+            Dim value As Object = Me.RTDCache(Symbol)(Metric)
 
-            If Not (TypeOf ([object]) Is String) Then
-                Return [object]
+            If Not (TypeOf (value) Is String) Then
+                Return value
             End If
 
             Return GeneralFunctions.ConvertToAppropriateType(CStr(Me.RTDCache(Symbol)(Metric)))
