@@ -126,9 +126,9 @@ Public Class QuoteMediaRtdClient
 
                 End If
 
-                ' Opens only from the states Initial, Closed and Failed. In any other state the
+                ' Opens only from the raw states 0, 4 and 5. In any other state the existing
                 ' connection is left as is and only the subscriptions are refreshed.
-                If Me.RTDClient.State = State.Initial OrElse Me.RTDClient.State = State.Failed OrElse Me.RTDClient.State = State.Closed Then
+                If Me.RTDClient.State = 0 OrElse Me.RTDClient.State = 5 OrElse Me.RTDClient.State = 4 Then
 
 
                     ' A new sid is fetched on every open.
@@ -173,9 +173,9 @@ Public Class QuoteMediaRtdClient
                 If Not (Me.RTDClient Is Nothing) Then
 
                     ' Closing the connection if it is not already closed
-                    If Not (Me.RTDClient.State = State.Closing) AndAlso
-                           Not (Me.RTDClient.State = State.Closed) AndAlso
-                           Not (Me.RTDClient.State = State.Failed) Then
+                    If Not (Me.RTDClient.State = 3) AndAlso
+                           Not (Me.RTDClient.State = 4) AndAlso
+                           Not (Me.RTDClient.State = 5) Then
 
                         Me.RTDClient.Close()
                     End If
@@ -600,9 +600,9 @@ Public Class QuoteMediaRtdClient
 
         Try
 
-            ' On state Failed the client is disposed and set to Nothing, and the keep-alive tick
+            ' On raw state 5 the client is disposed and set to Nothing, and the keep-alive tick
             ' builds a new one.
-            If (newValue = State.Failed) Then
+            If (newValue = 5) Then
                 Me.Disconnect()
             End If
 
@@ -760,9 +760,9 @@ Public Class QuoteMediaRtdClient
                     Me.StartStream()
 
                 Else
-                    ' State Closed only triggers Disconnect here. The client is recreated on the
+                    ' Raw state 4 only triggers Disconnect here. The client is recreated on the
                     ' following tick through the branch for a missing client.
-                    If Me.RTDClient.State = State.Closed Then
+                    If Me.RTDClient.State = 4 Then
 
                         ' Handling closed connection
                         Me.Disconnect()
