@@ -178,7 +178,7 @@ Public Class TechnicalCommonMethods
 
         Array.Copy(myRange, dblDat, myRange.Length)
         If UBound(dblDat, 2) + 1 <> 4 Then
-            MsgBox("Expecting four columns of data, try again.", vbExclamation, "Selmeren")
+            MsgBox("Expecting four columns of data, try again.", vbExclamation, "QuoteMedia")
 
             Return False
         End If
