@@ -14,7 +14,7 @@ Public Class DSQuoteMedia
     Implements IDataSeller
 
     Public Const ApiSIDExpireMinutes As Integer = 29
-    Public Overrides Property Code As Integer = 1    'Indicates the priority for auto selection as default datasource (smaller number means more higher priority)
+    Public Overrides Property Code As Integer = DataSellerCode.QuoteMedia    'Indicates the priority for auto selection as default datasource (smaller number means more higher priority)
     Public Overrides Property Name As String = "QuoteMedia"   'DS name for excel formulas and used by DS selector manager.
     Public Overrides Property Prefix As String = "QM"         'DS prefix for excel formulas. e.g. symbole names like QM!goog would used for symbols of this DS
 
